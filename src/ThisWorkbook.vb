@@ -626,7 +626,7 @@ Partial Public NotInheritable Class ThisWorkbook
                         ElseIf Not (MyApp.Intersect(destination, .Range(.Cells(ResRowSt, 3), .Cells(ResRowSt + ResMax - 1, 3))) Is Nothing) Then      '資源名
                             ' nn is the number of rows from ResRowSt down to the last non-empty
                             ' name in column 3. When it is 0 or less, nothing is changed.
-                            Dim nn As Integer = .Cells(ResMax + 1, 3).End(NetOffice.ExcelApi.Enums.XlDirection.xlUp).Row - ResRowSt + 1            'テーブルの行数
+                            Dim nn As Integer = .Cells(ResRowSt + ResMax, 3).End(NetOffice.ExcelApi.Enums.XlDirection.xlUp).Row - ResRowSt + 1            'テーブルの行数
                             Dim myrange As NetOffice.ExcelApi.Range
                             If nn > 0 Then
                                 Dim arrData(,) As Object        'Object(nn, 7)
