@@ -81,6 +81,7 @@ Namespace StandIn.Host
             _Window = New WorkbookWindow(Me)
             AddHandler Workbook.SheetActivated, AddressOf OnSheetActivated
             AddHandler Application.QuitRequested, AddressOf OnQuitRequested
+            AddHandler Workbook.Closed, Sub() If Not IsClosed Then Shutdown(True)
             Window.Show()
             Window.RefreshView()
             For Each name In {"Initialize", "InitializeDataBindings", "FinishInitialization"}
@@ -186,13 +187,21 @@ Namespace StandIn.Host
             If closing Then Return False
             closing = True
             Try
-                If Application.EnableEventsNow AndAlso Customization.RaiseBeforeClose() Then
-                    If Not IsClosed Then Window.RefreshView()
+                Dim cancel = Application.EnableEventsNow AndAlso Customization.RaiseBeforeClose()
+                If IsClosed Then Return True
+                If cancel Then
+                    Window.RefreshView()
                     Return False
                 End If
             Finally
                 closing = False
             End Try
+            Shutdown(closeWindow)
+            Return True
+        End Function
+
+        ' The workbook is gone: the customization shuts down and its window closes.
+        Private Sub Shutdown(closeWindow As Boolean)
             _IsClosed = True
             GetType(Vsto.WorkbookBase).GetMethod("OnShutdown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Customization, Nothing)
             ' Unloading the customization takes its open forms with it.
@@ -202,8 +211,7 @@ Namespace StandIn.Host
                 f.Dispose()
             Next
             If closeWindow Then Window.Close()
-            Return True
-        End Function
+        End Sub
 
         Private Function FindSheet(name As String) As NetOffice.ExcelApi.Worksheet
             Return VisibleSheets().First(Function(s) s.Name = name)

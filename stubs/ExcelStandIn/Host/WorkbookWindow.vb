@@ -46,6 +46,7 @@ Namespace StandIn.Host
             AddHandler grid.CellFormatting, AddressOf OnCellFormatting
             AddHandler grid.CellValuePushed, AddressOf OnCellValuePushed
             AddHandler grid.CellBeginEdit, AddressOf OnCellBeginEdit
+            AddHandler grid.CellEndEdit, Sub() session.Application.Editing = False
             AddHandler grid.CellMouseDown, AddressOf OnCellMouseDown
             AddHandler grid.CellMouseDoubleClick, AddressOf OnCellMouseDoubleClick
             AddHandler grid.MouseUp, Sub() PushSelection()
@@ -116,7 +117,7 @@ Namespace StandIn.Host
             updating = True
             grid.CurrentCell = grid(j, i)
             updating = False
-            grid.BeginEdit(True)
+            session.Application.Editing = grid.BeginEdit(True)
         End Sub
 
         Public ReadOnly Property IsEditing As Boolean
@@ -149,6 +150,8 @@ Namespace StandIn.Host
             If session.IsLockedCell(sheet, rowMap(e.RowIndex), colMap(e.ColumnIndex)) Then
                 e.Cancel = True
                 BeginInvoke(New Action(AddressOf session.RefuseProtected))
+            Else
+                session.Application.Editing = True ' Excel is not Ready while a cell is edited
             End If
         End Sub
 

@@ -455,11 +455,12 @@ Namespace NetOffice.ExcelApi
                 Return
             End If
             Dim t = s.Trim(), d As Double, dt As Date
+            Dim digits = t.IndexOfAny("0123456789".ToCharArray()) >= 0
             If String.Equals(t, "TRUE", StringComparison.OrdinalIgnoreCase) OrElse String.Equals(t, "FALSE", StringComparison.OrdinalIgnoreCase) Then
                 x.Value = (t.ToUpperInvariant() = "TRUE")
-            ElseIf Double.TryParse(t, NumberStyles.Float, CultureInfo.CurrentCulture, d) Then
+            ElseIf digits AndAlso Double.TryParse(t, NumberStyles.Float, CultureInfo.CurrentCulture, d) Then
                 x.Value = d
-            ElseIf t.EndsWith("%") AndAlso Double.TryParse(t.TrimEnd("%"c), NumberStyles.Float, CultureInfo.CurrentCulture, d) Then
+            ElseIf digits AndAlso t.EndsWith("%") AndAlso Double.TryParse(t.TrimEnd("%"c), NumberStyles.Float, CultureInfo.CurrentCulture, d) Then
                 x.Value = d / 100
                 If nf.NumberFormatId = 0 AndAlso String.IsNullOrEmpty(nf.Format) Then
                     x.Style.NumberFormat.NumberFormatId = If(t.Contains(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator), 10, 9)
