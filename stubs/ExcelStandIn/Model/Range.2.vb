@@ -373,18 +373,7 @@ Namespace NetOffice.ExcelApi
             Dim a = source.First
             For i = 0 To a.Rows - 1
                 For j = 0 To a.Cols - 1
-                    Dim x = source.XL.Cell(a.R1 + i, a.C1 + j)
-                    Dim v As XLCellValue = Blank.Value
-                    If x.HasFormula Then
-                        Try
-                            v = x.Value
-                        Catch ex As Exception
-                            v = x.CachedValue
-                        End Try
-                    Else
-                        v = x.Value
-                    End If
-                    XL.Cell(First.R1 + i, First.C1 + j).Value = v
+                    XL.Cell(First.R1 + i, First.C1 + j).Value = RawValue(source.XL.Cell(a.R1 + i, a.C1 + j))
                 Next
             Next
             Return True

@@ -387,17 +387,18 @@ Namespace NetOffice.ExcelApi
             End Get
         End Property
 
+        ' The value of a cell; a formula that ClosedXML can't evaluate gives its cached result.
+        Friend Shared Function RawValue(x As IXLCell) As XLCellValue
+            If Not x.HasFormula Then Return x.Value
+            Try
+                Return x.Value
+            Catch ex As Exception
+                Return x.CachedValue
+            End Try
+        End Function
+
         Friend Shared Function CellValue(x As IXLCell) As Object
-            Dim v As XLCellValue
-            If x.HasFormula Then
-                Try
-                    v = x.Value
-                Catch ex As Exception
-                    v = x.CachedValue
-                End Try
-            Else
-                v = x.Value
-            End If
+            Dim v As XLCellValue = RawValue(x)
             Select Case v.Type
                 Case XLDataType.Blank : Return Nothing
                 Case XLDataType.Boolean : Return v.GetBoolean()
