@@ -138,7 +138,7 @@ Partial Friend Class ButtonOfSetWbsEvent
                         TaskEd = CInt(DateDiff("d", SharedCommonClass.CalFirstDate, CDate(SheetWCells(WbsSeq + 1, SharedCommonClass.WbsEd))))
                         If TaskEd <= myFlag Then
                             TaskFlag = 1
-                            AnlArraySheetW(RN, 9) = .Cells(RN, 8).Value
+                            AnlArraySheetW(RN, 9) = AnlArraySheetW(RN, 8)
                             AnlArraySheetW(RN, 10) = SheetWCells(WbsSeq + 1, SharedCommonClass.WbsWl)
                             If CDbl(AnlArraySheetW(RN, 10)) = 0 Then
                                 TaskFlag = 2

@@ -359,7 +359,19 @@ Namespace NetOffice.ExcelApi
                 Return True
             End If
             target.Sheet.Touch()
-            target.XL.Cell(target.First.R1, target.First.C1).CopyFrom(XRange(First))
+            Dim a = First, r = target.First.R1, c = target.First.C1
+            If target.Sheet IsNot Sheet OrElse (r <= a.R1 AndAlso c <= a.C1) Then
+                target.XL.Cell(r, c).CopyFrom(XRange(First))
+            ElseIf r > a.R1 Then
+                ' An overlapping block further down is copied from its last row up, as Excel's result.
+                For i = a.Rows - 1 To 0 Step -1
+                    target.XL.Cell(r + i, c).CopyFrom(XL.Range(a.R1 + i, a.C1, a.R1 + i, a.C2))
+                Next
+            Else
+                For j = a.Cols - 1 To 0 Step -1
+                    target.XL.Cell(r, c + j).CopyFrom(XL.Range(a.R1, a.C1 + j, a.R2, a.C1 + j))
+                Next
+            End If
             Return True
         End Function
 
