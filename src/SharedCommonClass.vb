@@ -526,6 +526,8 @@ Public Class SharedCommonClass
         If MyCalendarDialogForm Is Nothing OrElse MyCalendarDialogForm.IsDisposed Then MyCalendarDialogForm = New CalendarDialogForm()
         Dim frm As CalendarDialogForm = MyCalendarDialogForm
         If frm.Visible Then frm.Hide()
+        ' A modal dialog that is open (ResEditForm) may have disabled this existing window.
+        frm.Enabled = True
         frm.PrpTitle = title
         frm.StartPosition = FormStartPosition.Manual
         Dim wa As Rectangle = Screen.FromPoint(New Point(left, top)).WorkingArea
@@ -541,6 +543,8 @@ Public Class SharedCommonClass
         If frm Is Nothing OrElse Not frm.Visible Then Exit Sub
         Dim op As Double = frm.Opacity
         frm.Opacity = 0
+        ' A modal form ends its dialog, so the forms it disabled are enabled again.
+        If frm.Modal Then frm.DialogResult = DialogResult.Cancel
         frm.Hide()
         frm.Opacity = op
     End Sub

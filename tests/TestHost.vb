@@ -85,6 +85,8 @@ Public Module TestHost
     Public Sub Choose(formType As String, comboName As String, index As Integer)
         Dim cb = CType(OpenForm(formType).Controls.Find(comboName, True).First(), ComboBox)
         cb.SelectedIndex = index
+        ' A user's choice also commits it (SelectionChangeCommitted), which setting the index doesn't.
+        CallPrivate(cb, "OnSelectionChangeCommitted", EventArgs.Empty)
         System.Windows.Forms.Application.DoEvents()
     End Sub
 
