@@ -5,14 +5,6 @@ Public Class BaseSheetTests
 
     Private Const Protect As String = "protected sheet"
 
-    ' Fixture B0 and one Set WBS (R0 of the notes); the calendar message is the only dialog.
-    Private Shared Function StartR0() As StandIn.Host.HostSession
-        Dim s = StartTrial()
-        EnterB0(s)
-        SetWbs(s, "rebuilt", "OK").AssertDone()
-        Return s
-    End Function
-
     ' Record actual (WBS main menu Button2), answering its confirmation Yes.
     Private Shared Sub Record()
         Using d As New UserDialogs()

@@ -13,14 +13,6 @@ Public Class SetWbsTests
     Private Const BarP = 13998939                    ' RGB(91, 155, 213)
     Private Const BarA = 3243501                     ' RGB(237, 125, 49)
 
-    ' B0 and the first Set WBS (the calendar is built, its info box answered).
-    Private Shared Function StartR0() As HostSession
-        Dim s = StartTrial()
-        EnterB0(s)
-        SetWbs(s, Rebuilt, "OK").AssertDone()
-        Return s
-    End Function
-
     ' Writes cells the user fills through the date dialogs (locked cells), as the fixture does.
     Private Shared Sub Put(s As HostSession, sheetName As String, ParamArray pairs As Object())
         Dim ws = Sheet(s, sheetName)

@@ -69,6 +69,14 @@ Public Module TestHost
         w.Protect()
     End Sub
 
+    ' Fixture B0 after one Set WBS (reference result R0), its rebuilt-calendar message answered.
+    Public Function StartR0() As HostSession
+        Dim s = StartTrial()
+        EnterB0(s)
+        SetWbs(s, "have been rebuilt", "OK").AssertDone()
+        Return s
+    End Function
+
     Public Function OpenForm(typeName As String) As Form
         Return System.Windows.Forms.Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.GetType().Name = typeName)
     End Function

@@ -8,14 +8,6 @@ Public Class WbsEditTests
 
     Private Shared ReadOnly Picked As Color = Color.FromArgb(51, 204, 255)
 
-    ' Fixture R0 of the notes: B0 and one Set WBS (its calendar notice answered).
-    Private Shared Function StartR0() As StandIn.Host.HostSession
-        Dim s = StartTrial()
-        EnterB0(s)
-        SetWbs(s, "calendar and the Gantt", "OK")
-        Return s
-    End Function
-
     ' Saved and opened again: the start-up prepares the input cells of the tasks and the Gantt header.
     Private Shared Function Reopened(s As StandIn.Host.HostSession) As StandIn.Host.HostSession
         Dim path = s.Workbook.FullName
