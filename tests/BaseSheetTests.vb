@@ -3,7 +3,7 @@ Imports NetOffice.ExcelApi.Enums
 
 Public Class BaseSheetTests
 
-    Private Const Protect As String = "protected sheet"
+    Private Const ProtectedMsg As String = "protected sheet"
 
     ' Record actual (WBS main menu Button2), answering its confirmation Yes.
     Private Shared Sub Record()
@@ -60,7 +60,7 @@ Public Class BaseSheetTests
         Try
             s.ActivateSheet("Base")
             Using d As New UserDialogs()
-                d.Answer(Protect, "OK").Answer(Protect, "OK")
+                d.Answer(ProtectedMsg, "OK").Answer(ProtectedMsg, "OK")
                 Assert.False(s.EditCell("Base", 13, 3, "Zed"))
                 Assert.False(s.EditCell("Base", 14, 3, "Zed"))
                 Assert.True(s.EditCell("Base", 15, 3, "Carol"))
@@ -110,12 +110,9 @@ Public Class BaseSheetTests
             EnterB0(s)
             For Each c In {New With {.Day = "Mon", .First = "LBL_MON", .Cell1 = "1"}, New With {.Day = "Sun", .First = "LBL_SUN", .Cell1 = "31"}}
                 Assert.True(s.EditCell("Base", 4, 3, c.Day))
-                Dim cal As Form = Nothing
-                For i = 0 To 59                                ' the grid is laid out when it activates;
-                    If i Mod 20 = 0 Then                       ' a user double-clicks again if it stays blank
-                        Assert.True(s.DoubleClick("WBS", 3, 6))   ' status date 2024-04-10: April 2024
-                        cal = Application.OpenForms.Cast(Of Form)().Last(Function(f) f.GetType().Name = "CalendarDialogForm" AndAlso f.Visible)
-                    End If
+                Assert.True(s.DoubleClick("WBS", 3, 6))        ' status date 2024-04-10: April 2024
+                Dim cal = Application.OpenForms.Cast(Of Form)().Last(Function(f) f.GetType().Name = "CalendarDialogForm" AndAlso f.Visible)
+                For i = 1 To 60                                ' the grid is laid out when the window activates
                     If cal.Controls.Find("LBL_01", True)(0).Text <> "" Then Exit For
                     Threading.Thread.Sleep(50) : Application.DoEvents()
                 Next
@@ -191,7 +188,7 @@ Public Class BaseSheetTests
     Public Sub J10_SwatchColoursAreReadBySetWbsAndTheGantt()
         Dim s = StartR0()
         Try
-            Dim b = Sheet(s, "Base")
+            Dim b = Sheet(s, "Base")                     ' the user's fill colour on the swatches (protection allows formatting)
             b.Range("F4").Interior.Color = 65535         ' TL0 yellow
             b.Range("F7").Interior.Color = 16711680      ' holidays blue
             b.Range("F8").Interior.Color = 65280         ' plan bars green
