@@ -433,10 +433,15 @@ Public Class SharedCommonClass
         If frm.Visible Then frm.Hide()
     End Sub
 
-    ' Showing activates the form; the window that was active gets the focus back.
+    ' Showing activates the form; the window that was active gets the focus back. Without an Excel
+    ' handle the workbook window owns the form, which keeps it above that window, and keeps the keyboard.
     Private Shared Sub ShowMenuForm(ByVal frm As Form)
         If frm Is Nothing OrElse frm.IsDisposed OrElse frm.Visible Then Exit Sub
         Dim act As Form = Form.ActiveForm
+        If ExcelWindowHandle = IntPtr.Zero AndAlso menuHostWindow IsNot Nothing Then
+            frm.Owner = menuHostWindow
+            act = menuHostWindow
+        End If
         frm.Show()
         If act IsNot Nothing AndAlso act IsNot frm AndAlso Not act.IsDisposed Then act.Activate()
     End Sub

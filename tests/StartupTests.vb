@@ -281,6 +281,13 @@ Public Class StartupTests
             Next
             s.ActivateSheet("WBS")
             Assert.Equal("WbsMain WbsTask", Panels())
+            ' Shown again, each panel stays above the workbook window (its owner) and leaves it the keyboard.
+            For Each sh In {"Analysis", "WBS", "Base"}
+                s.ActivateSheet(sh)
+                WaitFor(Function() False, 300)
+                Assert.True(s.Window.ContainsFocus)
+                Assert.All(System.Windows.Forms.Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Visible AndAlso f.Name.StartsWith("MenuOf")), Sub(f) Assert.Same(s.Window, f.Owner))
+            Next
         Finally
             Finish(s)
         End Try

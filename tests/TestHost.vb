@@ -81,6 +81,16 @@ Public Module TestHost
         Return System.Windows.Forms.Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.GetType().Name = typeName)
     End Function
 
+    ' Lets the windows run until cond holds or the time (ms) is up.
+    Public Sub WaitFor(cond As Func(Of Boolean), Optional ms As Integer = 3000)
+        Dim sw = Diagnostics.Stopwatch.StartNew()
+        Do Until cond() OrElse sw.ElapsedMilliseconds > ms
+            System.Windows.Forms.Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Loop
+        System.Windows.Forms.Application.DoEvents()
+    End Sub
+
     ' Presses a control of a floating menu form (e.g. "MenuOfWbsSheetMainForm", "Button1").
     Public Sub Press(formType As String, controlName As String)
         Dim f = OpenForm(formType)

@@ -122,15 +122,6 @@ Public Class WbsEditTests
         Return f
     End Function
 
-    Private Shared Sub WaitFor(cond As Func(Of Boolean))
-        Dim sw = Diagnostics.Stopwatch.StartNew()
-        Do Until cond() OrElse sw.ElapsedMilliseconds > 3000
-            System.Windows.Forms.Application.DoEvents()
-            Threading.Thread.Sleep(10)
-        Loop
-        System.Windows.Forms.Application.DoEvents()
-    End Sub
-
     ' The day label highlighted in the calendar, and its month caption.
     Private Shared Function PickedDay(cal As Form) As String
         Return Enumerable.Range(1, 42).Select(Function(i) Ctl(Of Label)(cal, "LBL_" & i.ToString("D2"))).Single(Function(l) l.BackColor.ToArgb() = Picked.ToArgb()).Text & " " & Ctl(Of Label)(cal, "LBL_YM").Text
