@@ -340,6 +340,8 @@ Friend Class CalendarDialogForm
                                     , -1 _
                                     , -1 _
                                     , False) Then
+            ' Without the holiday table the day shortcuts get no dates, so they are not offered.
+            LBL_43.Visible = False : LBL_44.Visible = False : LBL_45.Visible = False
             Exit Sub
         End If
 

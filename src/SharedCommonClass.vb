@@ -512,6 +512,8 @@ Public Class SharedCommonClass
         frm.PrpTextBox = tb
         frm.PrpDateFormat = dateFormat
         frm.ShowDialog()
+        ' The dialog's owner is closed after this; the shared form must not keep it.
+        frm.Owner = Nothing
     End Sub
 
     ''' <summary>

@@ -152,8 +152,13 @@ Public Class WbsEditTests
     Public Sub J13_DoubleClickOnDateCellsPicksWithTheCalendar()
         Dim s = StartR0()
         Try
+            ' The same calendar shown modally for a member's date first.
+            OnModal("ResPlanForm", Sub(f) Edit(f, 0, Sub(e) OnModal("CalendarDialogForm", Sub(c) Hit(c, Keys.Enter), Sub() Click(Ctl(Of TextBox)(e, "TxtBoxRStart"), True))),
+                    Sub() Assert.True(s.DoubleClick("WBS", 9, 10)))
             Dim cal = Calendar(s, 3, 6)
             Assert.True(cal.Visible)
+            ' Without the holiday table (en-US) the day shortcuts have no dates and are not offered.
+            Assert.False({"LBL_43", "LBL_44", "LBL_45"}.Any(Function(n) Ctl(Of Label)(cal, n).Visible))
             Assert.Equal("Status date", cal.Text)
             Assert.Equal("10 Apr 2024", PickedDay(cal))
             Assert.Equal({Color.FromArgb(221, 255, 221).ToArgb(), Color.FromArgb(255, 221, 255).ToArgb()}, {Ctl(Of Label)(cal, "LBL_07").BackColor.ToArgb(), Ctl(Of Label)(cal, "LBL_08").BackColor.ToArgb()})
