@@ -784,7 +784,7 @@ Friend Class CalendarDialogFunction
         With objParaSheet
 
             ' 月  1~12 整数 昇順
-            If FP_CheckNumber(CInt(.Cells(lngRow, 1).Value), lngTemp1) = False Then
+            If FP_CheckNumber(.Cells(lngRow, 1).Value, lngTemp1) = False Then
                 blnError = True
                 GP_AppendMessage(strPRE & "「月」が数値ではありません。", strMSG)
             ElseIf lngTemp1 < 1 Or lngTemp1 > 12 Then
@@ -797,7 +797,7 @@ Friend Class CalendarDialogFunction
                 lngPrevM = lngTemp1
             End If
             ' 処理区分  0~2 or 9 整数
-            If FP_CheckNumber(CInt(.Cells(lngRow, 2).Value), lngTemp2) = False Then
+            If FP_CheckNumber(.Cells(lngRow, 2).Value, lngTemp2) = False Then
                 blnError = True
                 GP_AppendMessage(strPRE & "「処理区分」が数値ではありません。", strMSG)
             ElseIf (lngTemp2 < 0 Or lngTemp2 > 2) And
@@ -811,7 +811,7 @@ Friend Class CalendarDialogFunction
             If blnError = False Then
                 If lngTemp2 = 0 Or lngTemp2 = 2 Then
                     '  [固定値]日  1~31 整数
-                    If FP_CheckNumber(CInt(.Cells(lngRow, 3).Value), lngTemp3) = False Then
+                    If FP_CheckNumber(.Cells(lngRow, 3).Value, lngTemp3) = False Then
                         blnError = True
                         GP_AppendMessage(strPRE & "「[固定値]日」が数値ではありません。", strMSG)
                     ElseIf lngTemp3 < 1 Then
@@ -839,7 +839,7 @@ Friend Class CalendarDialogFunction
                     End If
 
                     '  [固定値]振替  0~1 整数
-                    If FP_CheckNumber(CInt(.Cells(lngRow, 4).Value), lngTemp3) = False Then
+                    If FP_CheckNumber(.Cells(lngRow, 4).Value, lngTemp3) = False Then
                         blnError = True
                         GP_AppendMessage(strPRE & "「[固定値]振替」が数値ではありません。", strMSG)
                     ElseIf lngTemp3 < 0 Or lngTemp3 > 1 Then
@@ -861,7 +861,7 @@ Friend Class CalendarDialogFunction
 
                 ElseIf lngTemp2 = 1 Then
                     '  [HM]週数  1~5 整数
-                    If FP_CheckNumber(CInt(.Cells(lngRow, 5).Value), lngTemp3) = False Then
+                    If FP_CheckNumber(.Cells(lngRow, 5).Value, lngTemp3) = False Then
                         blnError = True
                         GP_AppendMessage(strPRE & "「[HM]週数」が数値ではありません。", strMSG)
                     ElseIf lngTemp3 < 1 Or lngTemp3 > 5 Then
@@ -870,7 +870,7 @@ Friend Class CalendarDialogFunction
                     End If
 
                     '  [HM]曜日  0~6 整数
-                    If FP_CheckNumber(CInt(.Cells(lngRow, 6).Value), lngTemp3) = False Then
+                    If FP_CheckNumber(.Cells(lngRow, 6).Value, lngTemp3) = False Then
                         blnError = True
                         GP_AppendMessage(strPRE & "「[HM]曜日」が数値ではありません。", strMSG)
                     ElseIf lngTemp3 < 0 Or lngTemp3 > 6 Then
@@ -901,7 +901,7 @@ Friend Class CalendarDialogFunction
             End If
 
             ' 開始年  0~{今年+3} 整数
-            If FP_CheckNumber(CInt(.Cells(lngRow, 8).Value), lngTemp4) = False Then
+            If FP_CheckNumber(.Cells(lngRow, 8).Value, lngTemp4) = False Then
                 blnError = True
                 GP_AppendMessage(strPRE & "「開始年」が数値ではありません。", strMSG)
             ElseIf lngTemp4 < 0 Or lngTemp4 > Today.Year + 3 Then
@@ -909,7 +909,7 @@ Friend Class CalendarDialogFunction
                 GP_AppendMessage(strPRE & "「開始年」の値が有効範囲外です。", strMSG)
             End If
             ' 終了年  1948~9999 整数
-            If FP_CheckNumber(CInt(.Cells(lngRow, 9).Value), lngTemp5) = False Then
+            If FP_CheckNumber(.Cells(lngRow, 9).Value, lngTemp5) = False Then
                 blnError = True
                 GP_AppendMessage(strPRE & "「終了年」が数値ではありません。", strMSG)
             ElseIf lngTemp5 < 1948 Or lngTemp5 > 9999 Then
@@ -945,7 +945,7 @@ Friend Class CalendarDialogFunction
     ''' Blank text is accepted as the number 0. Any other text must convert to Integer without
     ''' error.
     ''' </summary>
-    Private Function FP_CheckNumber(ByRef objValue As Integer, Optional ByRef lngValue As Integer = -1) As Boolean
+    Private Function FP_CheckNumber(ByVal objValue As Object, Optional ByRef lngValue As Integer = -1) As Boolean
         FP_CheckNumber = False
 
         Dim strGET As String = objValue

@@ -143,14 +143,14 @@ Public Class ActualsTests
         Dim path = NewCopy()
         Using wb As New XLWorkbook(path)
             Dim h = wb.Worksheet("Holidays")
-            h.Cell("A3").Value = 13 : h.Cell("C5").Value = 8 : h.Cell("G6").Value = ""
+            h.Cell("A3").Value = "x" : h.Cell("A4").Value = 13 : h.Cell("C5").Value = 8 : h.Cell("G6").Value = ""
             wb.Save()
         End Using
         Dim s As HostSession = Nothing
         Try
             s = StartJa(path, "祝日判定処理", "OK")
-            Assert.Equal("3行目：「月」の値が有効範囲外です。" & vbNewLine & "5行目：「[固定値]日」は入力不要です。" & vbNewLine &
-                         "6行目：「祝日名」が入力されていません。", startMessages(0))
+            Assert.Equal("3行目：「月」が数値ではありません。" & vbNewLine & "4行目：「月」の値が有効範囲外です。" & vbNewLine &
+                         "5行目：「[固定値]日」は入力不要です。" & vbNewLine & "6行目：「祝日名」が入力されていません。", startMessages(0))
             EnterB0(s)
             Dates(s, #4/1/2024#, #4/12/2024#, #4/15/2024#, #5/10/2024#, #5/7/2024#)
             SetWbs(s, "rebuilt", "OK").AssertDone()

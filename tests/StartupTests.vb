@@ -129,20 +129,32 @@ Public Class StartupTests
         End Try
     End Sub
 
+    ' A workbook saved after an English start is relabelled at a Japanese start, and back.
     <Fact>
     Public Sub J01_JapaneseStartShowsTheHolidaySheet()
         Dim before = Threading.Thread.CurrentThread.CurrentCulture
-        Dim s As HostSession = Nothing
+        Dim beforeUI = Threading.Thread.CurrentThread.CurrentUICulture
+        Dim path = NewCopy()
+        Dim s = StartTrial(path)
         Try
+            Finish(s, "Yes")
             Threading.Thread.CurrentThread.CurrentCulture = New CultureInfo("ja-JP")
-            s = StartTrial()
+            Threading.Thread.CurrentThread.CurrentUICulture = New CultureInfo("ja-JP")
+            s = StartTrial(path)
             Assert.Equal(XlSheetVisibility.xlSheetVisible, Sheet(s, "Holidays").Visible)
             Assert.Equal(0, Own(s, "SharedCommonClass", "DoNotSetCalendar"))
             Assert.True(CBool(Own(s, "SharedCalendarDialogFunction", "FP_InitAboutCalendar")))
             Assert.Equal("ja-JP", Threading.Thread.CurrentThread.CurrentCulture.Name)
+            Assert.Equal({"月", "人日"}, {Cell(s, "Base", "C5"), Cell(s, "Base", "C6")})
+            Finish(s, "Yes")
+            Threading.Thread.CurrentThread.CurrentCulture = before
+            Threading.Thread.CurrentThread.CurrentUICulture = beforeUI
+            s = StartTrial(path)
+            Assert.Equal({"Mon", "Person-day"}, {Cell(s, "Base", "C5"), Cell(s, "Base", "C6")})
         Finally
             Finish(s)
             Threading.Thread.CurrentThread.CurrentCulture = before
+            Threading.Thread.CurrentThread.CurrentUICulture = beforeUI
             ' A new process would start without the Japanese holiday table.
             If s IsNot Nothing Then s.Customization.GetType().Assembly.GetType("EVMtool_intl.SharedCalendarDialogFunction").GetField("g_blnInitAboutCalendar", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, False)
         End Try
