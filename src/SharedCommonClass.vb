@@ -443,7 +443,11 @@ Public Class SharedCommonClass
             act = menuHostWindow
         End If
         frm.Show()
-        If act IsNot Nothing AndAlso act IsNot frm AndAlso Not act.IsDisposed Then act.Activate()
+        If act IsNot Nothing AndAlso act IsNot frm AndAlso Not act.IsDisposed Then
+            act.Activate()
+            ' Mono can leave the keyboard in the shown form while the window is active again.
+            If act.ActiveControl IsNot Nothing Then act.ActiveControl.Focus()
+        End If
     End Sub
 
     ''' <summary>
