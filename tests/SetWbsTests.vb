@@ -91,7 +91,9 @@ Public Class SetWbsTests
             Assert.Equal(#4/10/2024#, CDate(Cell(s, "Analysis", "D2")))     ' nothing recomputed
             s.Select("WBS", "G11")
             Press("MenuOfWbsSheetTaskForm", "Button5") : Press("MenuOfWbsSheetTaskForm", "Button5")
+            Assert.Equal("ERROR", Shown(s, "F11"))
             SetWbs(s).AssertDone()
+            Assert.Equal("2", Shown(s, "F11"))                   ' the window shows it after the button
             Assert.Equal("2", Cell(s, "WBS", "F11"))
             Assert.Equal(0, FontColor(s, "WBS", "F11"))
             Assert.Equal(#4/1/2024#, CDate(Cell(s, "Analysis", "D2")))

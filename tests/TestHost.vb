@@ -110,6 +110,21 @@ Public Module TestHost
         Return d
     End Function
 
+    ' The window's grid cell that shows a cell (address like "F11") of the active sheet.
+    Public Function GridCell(s As HostSession, address As String) As DataGridViewCell
+        Dim g = s.Window.Controls.OfType(Of DataGridView)().Single()
+        Dim letters = address.TrimEnd("0123456789".ToCharArray())
+        Dim col = g.Columns.Cast(Of DataGridViewColumn)().Single(Function(c) c.HeaderText = letters)
+        Dim row = g.Rows.Cast(Of DataGridViewRow)().Single(Function(r) CStr(r.HeaderCell.Value) = address.Substring(letters.Length))
+        Return g(col.Index, row.Index)
+    End Function
+
+    ' What the window shows in a cell once the program is idle again (Mono's DoEvents raises no Idle).
+    Public Function Shown(s As HostSession, address As String) As String
+        System.Windows.Forms.Application.RaiseIdle(EventArgs.Empty)
+        Return CStr(GridCell(s, address).Value)
+    End Function
+
     ' Calls a private member of a first-commit class, for the few paths only the program reaches.
     Public Function CallPrivate(target As Object, name As String, ParamArray args As Object()) As Object
         Return target.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.Public).Invoke(target, args)

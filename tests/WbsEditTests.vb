@@ -115,9 +115,23 @@ Public Class WbsEditTests
         ' The click on the sheet brings the workbook window to the front first.
         s.Window.Activate()
         WaitFor(Function() Form.ActiveForm Is s.Window)
-        Assert.True(s.DoubleClick("WBS", row, col))
-        Dim f = If(cal, OpenForm("CalendarDialogForm"))
-        WaitFor(Function() If(cal Is Nothing, Form.ActiveForm Is f, fired))
+        ' The grid's mouse messages of a double-click: the handler's Cancel leaves no edit and no box.
+        Dim g = s.Window.Controls.OfType(Of DataGridView)().Single()
+        Dim c = GridCell(s, Sheet(s, "WBS").Cells(row, col).Address.Replace("$", ""))
+        Dim r = g.GetCellDisplayRectangle(c.ColumnIndex, c.RowIndex, False)
+        Dim f As Form = Nothing
+        Using d As New UserDialogs()
+            For Each clicks In {1, 2}
+                Dim m As New MouseEventArgs(MouseButtons.Left, clicks, r.X + 4, r.Y + 4, 0)
+                CallPrivate(g, "OnMouseDown", m)
+                If clicks = 2 Then CallPrivate(g, "OnMouseDoubleClick", m)
+                CallPrivate(g, "OnMouseUp", m)
+            Next
+            f = If(cal, OpenForm("CalendarDialogForm"))
+            WaitFor(Function() If(cal Is Nothing, Form.ActiveForm Is f, fired))
+            d.AssertDone()
+        End Using
+        Assert.False(s.Window.IsEditing)
         If cal IsNot Nothing Then RemoveHandler cal.Activated, h
         Return f
     End Function
@@ -143,6 +157,7 @@ Public Class WbsEditTests
             Using d As New UserDialogs()
                 d.Answer("Enter a workload of 0 or more.", "Cancel").Answer("Enter a progress between 0 and 1", "Cancel").Answer("protected sheet", "OK")
                 Assert.True(s.EditCell("WBS", 9, 7, "Task A1"))
+                Assert.True(s.EditCell("WBS", 13, 7, "Task C"))     ' below the last block
                 Assert.True(s.EditCell("WBS", 9, 18, "12"))
                 Assert.True(s.EditCell("WBS", 10, 19, "0.5"))
                 Assert.False(s.EditCell("WBS", 9, 18, "-1"))
@@ -470,9 +485,9 @@ Public Class WbsEditTests
 
     <Fact>
     Public Sub J21_HolidayMarksAreTakenByTheNextSetWbs()
-        Dim s = Reopened(StartR0())
+        Dim s = StartR0()
         Try
-            Assert.True(s.EditCell("WBS", 3, 23, "x"))
+            Answering(Sub() Assert.True(s.EditCell("WBS", 3, 23, "x")))
             SetWbs(s).AssertDone()
             Assert.Equal({1.0, 0.7778}, {V(s, "W3"), Math.Round(CDbl(V(s, "S9")), 4)})
             Assert.True(s.EditCell("WBS", 3, 23, ""))

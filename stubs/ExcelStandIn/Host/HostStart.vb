@@ -82,6 +82,7 @@ Namespace StandIn.Host
             AddHandler Workbook.SheetActivated, AddressOf OnSheetActivated
             AddHandler Application.QuitRequested, AddressOf OnQuitRequested
             AddHandler Workbook.Closed, Sub() If Not IsClosed Then Shutdown(True)
+            AddHandler System.Windows.Forms.Application.Idle, AddressOf OnIdle
             Window.Show()
             Window.RefreshView()
             For Each name In {"Initialize", "InitializeDataBindings", "FinishInitialization"}
@@ -117,6 +118,12 @@ Namespace StandIn.Host
             If Not IsClosed Then Window.RefreshView()
         End Sub
 
+        ' Excel repaints once code run from a menu form, a dialog or the calendar is done, with screen
+        ' updating on.
+        Private Sub OnIdle(sender As Object, e As EventArgs)
+            If Not IsClosed AndAlso Application.ScreenUpdating AndAlso Window.ShownChanges <> Workbook.Changes Then Window.RefreshView()
+        End Sub
+
         ' Excel's Quit closes the workbook (BeforeClose once; its Cancel keeps it open).
         Private Sub OnQuitRequested(sender As Object, e As EventArgs)
             CloseCore(True)
@@ -126,7 +133,6 @@ Namespace StandIn.Host
         Public Sub ActivateSheet(name As String)
             Dim ws = FindSheet(name)
             If ws IsNot ActiveSheet Then ws.Activate()
-            Window.RefreshView()
         End Sub
 
         ' The user selects cells (address like "A1" or "$B$2:$C$5") on a sheet.
@@ -203,6 +209,7 @@ Namespace StandIn.Host
         ' The workbook is gone: the customization shuts down and its window closes.
         Private Sub Shutdown(closeWindow As Boolean)
             _IsClosed = True
+            RemoveHandler System.Windows.Forms.Application.Idle, AddressOf OnIdle
             GetType(Vsto.WorkbookBase).GetMethod("OnShutdown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Customization, Nothing)
             ' Unloading the customization takes its open forms with it.
             Dim own = Customization.GetType().Assembly
@@ -231,7 +238,7 @@ Namespace StandIn.Host
         End Function
 
         Friend Function IsLockedCell(ws As NetOffice.ExcelApi.Worksheet, row As Integer, col As Integer) As Boolean
-            Return ws.XL.IsProtected AndAlso ws.XL.Cell(row, col).Style.Protection.Locked
+            Return ws.XL.IsProtected AndAlso ws.LockedAt(row, col)
         End Function
 
         Friend Sub RefuseProtected()

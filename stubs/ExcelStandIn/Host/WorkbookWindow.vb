@@ -20,6 +20,10 @@ Namespace StandIn.Host
         Private rowMap As Integer() = {}
         Private colMap As Integer() = {}
         Private updating As Boolean
+        Private clicking As Boolean ' a mouse button is down on the grid: Excel starts no edit on a click
+        Friend ShownChanges As Integer = -1
+        ' The texts shown since the last RefreshView, which the grid keeps until the next one.
+        Private ReadOnly shownText As New Dictionary(Of Point, Object)
 
         Friend Sub New(session As HostSession)
             Me.session = session
@@ -49,7 +53,11 @@ Namespace StandIn.Host
             AddHandler grid.CellEndEdit, Sub() session.Application.Editing = False
             AddHandler grid.CellMouseDown, AddressOf OnCellMouseDown
             AddHandler grid.CellMouseDoubleClick, AddressOf OnCellMouseDoubleClick
-            AddHandler grid.MouseUp, Sub() PushSelection()
+            AddHandler grid.MouseDown, Sub() clicking = True
+            AddHandler grid.MouseUp, Sub()
+                                         clicking = False
+                                         PushSelection()
+                                     End Sub
             AddHandler grid.KeyUp, Sub() PushSelection()
             AddHandler tabs.SelectedIndexChanged, AddressOf OnTabChanged
         End Sub
@@ -58,6 +66,8 @@ Namespace StandIn.Host
         Friend Sub RefreshView()
             If IsDisposed Then Return
             updating = True
+            ShownChanges = session.Workbook.Changes
+            shownText.Clear()
             Try
                 If grid.IsCurrentCellInEditMode Then grid.CancelEdit() : grid.EndEdit()
                 sheet = session.ActiveSheet
@@ -68,8 +78,9 @@ Namespace StandIn.Host
                 End If
                 tabs.SelectedIndex = names.IndexOf(sheet.Name)
                 Dim used = sheet.XL.RangeUsed(XLCellsUsedOptions.AllContents Or XLCellsUsedOptions.NormalFormats Or XLCellsUsedOptions.MergedRanges)
-                Dim lastRow = If(used Is Nothing, 1, used.RangeAddress.LastAddress.RowNumber)
-                Dim lastCol = If(used Is Nothing, 1, used.RangeAddress.LastAddress.ColumnNumber)
+                ' The sheet goes on past the used range, as in Excel: some empty rows and columns show that.
+                Dim lastRow = Math.Min(XLHelper.MaxRowNumber, If(used Is Nothing, 1, used.RangeAddress.LastAddress.RowNumber) + 20)
+                Dim lastCol = Math.Min(XLHelper.MaxColumnNumber, If(used Is Nothing, 1, used.RangeAddress.LastAddress.ColumnNumber) + 5)
                 rowMap = Enumerable.Range(1, lastRow).Where(Function(r) Not sheet.XL.Row(r).IsHidden).ToArray()
                 colMap = Enumerable.Range(1, lastCol).Where(Function(c) Not sheet.XL.Column(c).IsHidden).ToArray()
                 grid.Rows.Clear()
@@ -114,6 +125,7 @@ Namespace StandIn.Host
         Friend Sub BeginCellEdit(row As Integer, col As Integer)
             Dim i = Array.IndexOf(rowMap, row), j = Array.IndexOf(colMap, col)
             If i < 0 OrElse j < 0 Then Return
+            clicking = False
             updating = True
             grid.CurrentCell = grid(j, i)
             updating = False
@@ -128,16 +140,21 @@ Namespace StandIn.Host
 
         Private Sub OnCellValueNeeded(sender As Object, e As DataGridViewCellValueEventArgs)
             If e.RowIndex >= rowMap.Length OrElse e.ColumnIndex >= colMap.Length Then Return
+            Dim key As New Point(e.ColumnIndex, e.RowIndex), text As Object = Nothing
+            If shownText.TryGetValue(key, text) Then e.Value = text : Return
             Try
                 e.Value = sheet.XL.Cell(rowMap(e.RowIndex), colMap(e.ColumnIndex)).GetFormattedString(CultureInfo.CurrentCulture)
             Catch ex As Exception
                 e.Value = "#VALUE!"
             End Try
+            shownText(key) = e.Value
         End Sub
 
         Private Sub OnCellFormatting(sender As Object, e As DataGridViewCellFormattingEventArgs)
             If e.RowIndex < 0 OrElse e.ColumnIndex < 0 OrElse e.RowIndex >= rowMap.Length OrElse e.ColumnIndex >= colMap.Length Then Return
-            Dim fill = sheet.XL.Cell(rowMap(e.RowIndex), colMap(e.ColumnIndex)).Style.Fill
+            Dim style = sheet.XL.Cell(rowMap(e.RowIndex), colMap(e.ColumnIndex)).Style
+            e.CellStyle.Padding = New Padding(style.Alignment.Indent * 10, 0, 0, 0) ' Excel's indent, about a character per level
+            Dim fill = style.Fill
             If fill.PatternType = XLFillPatternValues.None Then Return
             Try
                 e.CellStyle.BackColor = fill.BackgroundColor.Color
@@ -147,7 +164,9 @@ Namespace StandIn.Host
 
         Private Sub OnCellBeginEdit(sender As Object, e As DataGridViewCellCancelEventArgs)
             If updating Then Return
-            If session.IsLockedCell(sheet, rowMap(e.RowIndex), colMap(e.ColumnIndex)) Then
+            If clicking Then
+                e.Cancel = True
+            ElseIf session.IsLockedCell(sheet, rowMap(e.RowIndex), colMap(e.ColumnIndex)) Then
                 e.Cancel = True
                 BeginInvoke(New Action(AddressOf session.RefuseProtected))
             Else

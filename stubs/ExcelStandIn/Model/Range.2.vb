@@ -65,10 +65,15 @@ Namespace NetOffice.ExcelApi
 
         Public Property Locked As Object
             Get
-                Return TopLeftStyle().Protection.Locked
+                Return Sheet.LockedAt(First.R1, First.C1)
             End Get
             Set(value As Object)
+                Sheet.GrowLocks()
                 Format(Sub(s) s.Protection.Locked = CBool(value))
+                For Each b In Blocks.Where(Function(x) x.R2 = Area.MaxRow OrElse x.C2 = Area.MaxCol)
+                    Sheet.AddLockTail(b, CBool(value))
+                Next
+                Sheet.LocksSet()
             End Set
         End Property
 
@@ -296,6 +301,7 @@ Namespace NetOffice.ExcelApi
         ' Whole rows (columns) insert new ones above (left of) the first, formatted like the row
         ' above; other blocks shift cells down, or right with shift xlShiftToRight.
         Public Function Insert(Optional shift As Object = Nothing, Optional copyOrigin As Object = Nothing) As Object
+            Sheet.GrowLocks()
             Sheet.Touch()
             Dim b = First
             If b.WholeRows AndAlso kind <> RangeKind.Columns Then
@@ -307,12 +313,14 @@ Namespace NetOffice.ExcelApi
             Else
                 XRange(b).InsertRowsAbove(b.Rows)
             End If
+            Sheet.LocksSet()
             Return True
         End Function
 
         ' Whole rows (columns) are removed and the ones below (right) move up (left); other blocks
         ' shift cells up, or left with shift xlShiftToLeft.
         Public Function Delete(Optional shift As Object = Nothing) As Object
+            Sheet.GrowLocks()
             Sheet.Touch()
             Dim b = First
             If b.WholeRows AndAlso kind <> RangeKind.Columns Then
@@ -322,6 +330,7 @@ Namespace NetOffice.ExcelApi
             Else
                 XRange(b).Delete(If(Not Omitted(shift) AndAlso CInt(shift) = -4159, XLShiftDeletedCells.ShiftCellsLeft, XLShiftDeletedCells.ShiftCellsUp))
             End If
+            Sheet.LocksSet()
             Return True
         End Function
 
@@ -358,6 +367,7 @@ Namespace NetOffice.ExcelApi
                 LinkClipboard.Put("[" & Sheet.Parent.Name & "]" & Sheet.Name, AddressText(True))
                 Return True
             End If
+            target.Sheet.GrowLocks()
             target.Sheet.Touch()
             Dim a = First, r = target.First.R1, c = target.First.C1
             If target.Sheet IsNot Sheet OrElse (r <= a.R1 AndAlso c <= a.C1) Then
@@ -372,6 +382,7 @@ Namespace NetOffice.ExcelApi
                     target.XL.Cell(r, c + j).CopyFrom(XL.Range(a.R1, a.C1 + j, a.R2, a.C1 + j))
                 Next
             End If
+            target.Sheet.LocksSet()
             Return True
         End Function
 

@@ -18,6 +18,8 @@ Namespace NetOffice.ExcelApi
         Public ReadOnly Property WorksheetList As New List(Of Worksheet)
         ' False after any change made by code; True after Save.
         Public Property Saved As Boolean
+        ' Counts the changes, for the window to show the workbook as it is.
+        Friend Changes As Integer
 
         ' Raised when Worksheet.Activate makes another sheet the active one.
         Public Event SheetActivated(sheet As Worksheet)

@@ -29,6 +29,7 @@ Namespace NetOffice.ExcelApi
         ' Every change made by code goes through here: the workbook is no longer saved.
         Friend Sub Touch()
             version += 1
+            Parent.Changes += 1
             Parent.Saved = False
         End Sub
 
@@ -102,6 +103,48 @@ Namespace NetOffice.ExcelApi
             If u Is Nothing Then Return New Area(1, 1, 1, 1)
             Dim last = u.RangeAddress.LastAddress
             Return New Area(1, 1, last.RowNumber, last.ColumnNumber)
+        End Function
+
+        ' Locked formats of blocks reaching the last row or column, in order: Range.Format applies
+        ' them only up to the extent; they cover the cells used later as well, as in Excel.
+        Private ReadOnly lockTails As New List(Of KeyValuePair(Of Area, Boolean))
+        Private grown As Area
+
+        Friend Sub AddLockTail(a As Area, locked As Boolean)
+            If a.WholeRows AndAlso a.WholeCols Then lockTails.Clear()
+            lockTails.Add(New KeyValuePair(Of Area, Boolean)(a, locked))
+        End Sub
+
+        ' Gives the cells that came into use since the last call the Locked flags of the tails; a
+        ' change that sets Locked flags itself (a Locked format, copy, insert, delete) calls it
+        ' first and LocksSet after, so that the tails don't reach the cells it sets.
+        Friend Sub GrowLocks()
+            If lockTails.Count = 0 Then Return
+            Dim e = Extent()
+            ' The new rows below, and the new columns right of the part done before.
+            For Each p In {({grown.R2 + 1, 1, e.R2}), ({1, grown.C2 + 1, grown.R2})}
+                For Each t In lockTails
+                    Dim a = t.Key, r1 = Math.Max(p(0), a.R1), c1 = Math.Max(p(1), a.C1), r2 = Math.Min(p(2), a.R2), c2 = Math.Min(e.C2, a.C2)
+                    If r1 <= r2 AndAlso c1 <= c2 Then XL.Range(r1, c1, r2, c2).Style.Protection.Locked = t.Value
+                Next
+            Next
+            grown = e
+        End Sub
+
+        Friend Sub LocksSet()
+            If lockTails.Count > 0 Then grown = Extent()
+        End Sub
+
+        ' A cell's Locked flag; beyond the extent the last tail covering it decides.
+        Friend Function LockedAt(row As Integer, col As Integer) As Boolean
+            GrowLocks()
+            If lockTails.Count > 0 AndAlso (row > grown.R2 OrElse col > grown.C2) Then
+                For i = lockTails.Count - 1 To 0 Step -1
+                    Dim a = lockTails(i).Key
+                    If a.R1 <= row AndAlso row <= a.R2 AndAlso a.C1 <= col AndAlso col <= a.C2 Then Return lockTails(i).Value
+                Next
+            End If
+            Return XL.Cell(row, col).Style.Protection.Locked
         End Function
 
         Public Property Visible As XlSheetVisibility
