@@ -515,6 +515,8 @@ Public Class SharedCommonClass
         frm.PrpEntMode = 1
         frm.PrpTextBox = tb
         frm.PrpDateFormat = dateFormat
+        ' Mono's ShowDialog disables every open form, this one too once it has been shown.
+        If frm.IsHandleCreated Then frm.BeginInvoke(New Action(Sub() frm.Enabled = True))
         frm.ShowDialog()
         ' The dialog's owner is closed after this; the shared form must not keep it.
         frm.Owner = Nothing
@@ -530,6 +532,8 @@ Public Class SharedCommonClass
         frm.PrpRange = target
         frm.Show()
         frm.Activate()
+        ' Mono may keep the keyboard in the sheet after the form was shown modally.
+        frm.Focus()
     End Sub
 
     ' Title and position, kept inside the screen.

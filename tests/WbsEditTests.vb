@@ -167,11 +167,15 @@ Public Class WbsEditTests
     Public Sub J13_DoubleClickOnDateCellsPicksWithTheCalendar()
         Dim s = StartR0()
         Try
-            ' The same calendar shown modally for a member's date first.
-            OnModal("ResPlanForm", Sub(f) Edit(f, 0, Sub(e) OnModal("CalendarDialogForm", Sub(c) Hit(c, Keys.Enter), Sub() Click(Ctl(Of TextBox)(e, "TxtBoxRStart"), True))),
-                    Sub() Assert.True(s.DoubleClick("WBS", 9, 10)))
+            ' The same calendar shown modally for a member's date, before and after the cells' use.
+            Dim memberDate = Sub(k As Keys) OnModal("ResPlanForm", Sub(f) Edit(f, 0, Sub(e) OnModal("CalendarDialogForm", Sub(c)
+                                                                                                                     Assert.True(c.Enabled)
+                                                                                                                     Hit(c, k)
+                                                                                                                 End Sub, Sub() Click(Ctl(Of TextBox)(e, "TxtBoxRStart"), True))),
+                                             Sub() Assert.True(s.DoubleClick("WBS", 9, 10)))
+            memberDate(Keys.Enter)
             Dim cal = Calendar(s, 3, 6)
-            Assert.True(cal.Visible)
+            Assert.True(cal.Visible AndAlso cal.ContainsFocus)
             ' Without the holiday table (en-US) the day shortcuts have no dates and are not offered.
             Assert.False({"LBL_43", "LBL_44", "LBL_45"}.Any(Function(n) Ctl(Of Label)(cal, n).Visible))
             Assert.Equal("Status date", cal.Text)
@@ -196,6 +200,7 @@ Public Class WbsEditTests
             Assert.Equal("1 May 2024", PickedDay(cal))
             Click(Ctl(Of Label)(cal, "LBL_06"))
             Assert.Equal(#5/3/2024#, V(s, "Q11"))
+            memberDate(Keys.Escape)
         Finally
             Finish(s)
         End Try
