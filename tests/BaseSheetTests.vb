@@ -112,10 +112,7 @@ Public Class BaseSheetTests
                 Assert.True(s.EditCell("Base", 4, 3, c.Day))
                 Assert.True(s.DoubleClick("WBS", 3, 6))        ' status date 2024-04-10: April 2024
                 Dim cal = Application.OpenForms.Cast(Of Form)().Last(Function(f) f.GetType().Name = "CalendarDialogForm" AndAlso f.Visible)
-                For i = 1 To 60                                ' the grid is laid out when the window activates
-                    If cal.Controls.Find("LBL_01", True)(0).Text <> "" Then Exit For
-                    Threading.Thread.Sleep(50) : Application.DoEvents()
-                Next
+                WaitFor(Function() cal.Controls.Find("LBL_01", True)(0).Text <> "")   ' the grid is laid out when the window activates
                 Assert.Equal(2, cal.Controls.Find(c.First, True)(0).Left)
                 Assert.Equal(c.Cell1, cal.Controls.Find("LBL_01", True)(0).Text)
                 cal.Hide() : Application.DoEvents()
