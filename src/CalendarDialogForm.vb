@@ -235,6 +235,13 @@ Friend Class CalendarDialogForm
 
     End Sub
 
+    ' Mono gives the keyboard back to a hidden combo when the form is activated again (or to no
+    ' control at all when that happened while a modal dialog disabled it), and keeps it in a combo
+    ' that is hidden. A combo passes each key to the form twice, so the form takes the keyboard.
+    Private Sub CalendarForm_TakeKeyboard(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated, Me.EnabledChanged, CBO_YEAR.VisibleChanged, CBO_MONTH.VisibleChanged, CBO_YEAR.GotFocus, CBO_MONTH.GotFocus
+        If ActiveControl IsNot Nothing AndAlso Not ActiveControl.Visible Then Focus()
+    End Sub
+
     Private Sub CalendarForm_Deactivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Deactivate
 
         ' Losing focus hides the form, the same as Escape.

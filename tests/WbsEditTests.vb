@@ -19,10 +19,17 @@ Public Class WbsEditTests
         Return CType(f.Controls.Find(name, True).First(), T)
     End Function
 
-    ' The user's key press on a form (its key handler) and mouse click or double-click on a control.
+    ' The user's key presses on the active form f: key-down messages through the message loop to the
+    ' window that holds Mono's keyboard focus; and mouse click or double-click on a control.
     Private Shared Sub Hit(f As Form, ParamArray ks As Keys())
+        Assert.Same(f, Form.ActiveForm)
+        Dim swf = GetType(Form).Assembly
+        Dim msg = swf.GetType("System.Windows.Forms.Msg")
+        Dim post = swf.GetType("System.Windows.Forms.XplatUI").GetMethod("PostMessage", BindingFlags.NonPublic Or BindingFlags.Static, Nothing, {GetType(IntPtr), msg, GetType(IntPtr), GetType(IntPtr)}, Nothing)
         For Each k In ks
-            CallPrivate(f, "OnKeyDown", New KeyEventArgs(k))
+            Dim focus = swf.GetType("System.Windows.Forms.XplatUIX11").GetField("FocusWindow", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
+            post.Invoke(Nothing, {focus, [Enum].ToObject(msg, &H100), New IntPtr(k), IntPtr.Zero})
+            System.Windows.Forms.Application.DoEvents()
         Next
     End Sub
 
@@ -171,6 +178,7 @@ Public Class WbsEditTests
             Dim memberDate = Sub(k As Keys) OnModal("ResPlanForm", Sub(f) Edit(f, 0, Sub(e) OnModal("CalendarDialogForm", Sub(c)
                                                                                                                      Assert.True(c.Enabled)
                                                                                                                      Hit(c, k)
+                                                                                                                     Assert.False(c.Visible)
                                                                                                                  End Sub, Sub() Click(Ctl(Of TextBox)(e, "TxtBoxRStart"), True))),
                                              Sub() Assert.True(s.DoubleClick("WBS", 9, 10)))
             memberDate(Keys.Enter)
@@ -218,11 +226,15 @@ Public Class WbsEditTests
             Assert.Equal(Enumerable.Range(2014, last - 2013).Select(Function(y) CStr(y)), years.Items.Cast(Of String)())
             years.SelectedItem = "2020"
             Assert.Equal("1 Apr 2020", PickedDay(cal))
+            ' A month picked in its list (which takes the keyboard), then keys.
             Click(Ctl(Of Label)(cal, "LBL_MONTH"))
-            Ctl(Of ComboBox)(cal, "CBO_MONTH").SelectedItem = "Feb"
+            Dim months = Ctl(Of ComboBox)(cal, "CBO_MONTH")
+            months.Focus()
+            months.SelectedItem = "Feb"
             Assert.Equal("1 Feb 2020", PickedDay(cal))
-            Hit(cal, Keys.End)
-            Hit(cal, Keys.Enter)
+            Hit(cal, Keys.Right)
+            Assert.Equal("2 Feb 2020", PickedDay(cal))
+            Hit(cal, Keys.End, Keys.Enter)
             Assert.Equal(#2/29/2020#, V(s, "F3"))
 
             ' Beyond December of this year + 3 the view stays with the range message.
@@ -235,7 +247,6 @@ Public Class WbsEditTests
                 d.AssertDone()
             End Using
             Assert.Equal("1 Feb " & (Date.Today.Year + 3), PickedDay(cal))
-            Hit(cal, Keys.Escape)
             Assert.Equal(#2/29/2020#, V(s, "F3"))
         Finally
             Finish(s)
