@@ -532,8 +532,6 @@ Public Class SharedCommonClass
         frm.PrpRange = target
         frm.Show()
         frm.Activate()
-        ' Mono may keep the keyboard in the sheet after the form was shown modally.
-        frm.Focus()
     End Sub
 
     ' Title and position, kept inside the screen.
