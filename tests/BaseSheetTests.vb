@@ -49,6 +49,23 @@ Public Class BaseSheetTests
             Assert.Null(Cell(s, "Base", "D16"))
             Assert.Null(Cell(s, "Base", "D17"))
             Assert.Equal(4.0, CDbl(Cell(s, "Base", "H12")))
+            ' Two names typed in the window's grid, each with Enter: the window repaints between
+            ' Enter's key-down and key-up, and the next name goes one row down.
+            s.Select("Base", "C17")
+            s.Window.Activate()
+            Dim g = s.Window.Controls.OfType(Of DataGridView)().Single()
+            g.Focus()
+            WaitFor(Function() g.Focused)
+            For Each name In {"Hana", "Kenji"}
+                For Each ch In name
+                    PostKey(&H102, AscW(ch))   ' the character (Mono makes one of a key-down too)
+                Next
+                PostKey(&H100, Keys.Return)
+                System.Windows.Forms.Application.RaiseIdle(EventArgs.Empty)
+                PostKey(&H101, Keys.Return)
+            Next
+            Assert.Equal({"Hana", "Kenji"}, {Cell(s, "Base", "C17"), Cell(s, "Base", "C18")})
+            Assert.Equal(6.0, CDbl(Cell(s, "Base", "H12")))
         Finally
             Finish(s)
         End Try

@@ -135,6 +135,19 @@ Public Module TestHost
         Return CStr(GridCell(s, address).Value)
     End Function
 
+    ' A key message (&H100 down, &H101 up, &H102 character) through the message loop to the window
+    ' that holds Mono's keyboard focus, as a typed key goes. The program's loop lets that control
+    ' pre-process it first (dialog keys such as Enter), which Mono's DoEvents doesn't.
+    Public Sub PostKey(message As Integer, key As Integer)
+        Dim swf = GetType(Form).Assembly
+        Dim msg = swf.GetType("System.Windows.Forms.Msg")
+        Dim post = swf.GetType("System.Windows.Forms.XplatUI").GetMethod("PostMessage", BindingFlags.NonPublic Or BindingFlags.Static, Nothing, {GetType(IntPtr), msg, GetType(IntPtr), GetType(IntPtr)}, Nothing)
+        Dim focus = CType(swf.GetType("System.Windows.Forms.XplatUIX11").GetField("FocusWindow", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), IntPtr)
+        Dim m = System.Windows.Forms.Message.Create(focus, message, New IntPtr(key), IntPtr.Zero), c = Control.FromHandle(focus)
+        If c Is Nothing OrElse c.PreProcessControlMessage(m) <> PreProcessControlState.MessageProcessed Then post.Invoke(Nothing, {focus, [Enum].ToObject(msg, message), New IntPtr(key), IntPtr.Zero})
+        System.Windows.Forms.Application.DoEvents()
+    End Sub
+
     ' Calls a private member of a first-commit class, for the few paths only the program reaches.
     Public Function CallPrivate(target As Object, name As String, ParamArray args As Object()) As Object
         Return target.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.Public).Invoke(target, args)

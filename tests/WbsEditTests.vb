@@ -19,17 +19,11 @@ Public Class WbsEditTests
         Return CType(f.Controls.Find(name, True).First(), T)
     End Function
 
-    ' The user's key presses on the active form f: key-down messages through the message loop to the
-    ' window that holds Mono's keyboard focus; and mouse click or double-click on a control.
+    ' The user's key presses on the active form f (PostKey); and mouse click or double-click on a control.
     Private Shared Sub Hit(f As Form, ParamArray ks As Keys())
         Assert.Same(f, Form.ActiveForm)
-        Dim swf = GetType(Form).Assembly
-        Dim msg = swf.GetType("System.Windows.Forms.Msg")
-        Dim post = swf.GetType("System.Windows.Forms.XplatUI").GetMethod("PostMessage", BindingFlags.NonPublic Or BindingFlags.Static, Nothing, {GetType(IntPtr), msg, GetType(IntPtr), GetType(IntPtr)}, Nothing)
         For Each k In ks
-            Dim focus = swf.GetType("System.Windows.Forms.XplatUIX11").GetField("FocusWindow", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
-            post.Invoke(Nothing, {focus, [Enum].ToObject(msg, &H100), New IntPtr(k), IntPtr.Zero})
-            System.Windows.Forms.Application.DoEvents()
+            PostKey(&H100, k)
         Next
     End Sub
 

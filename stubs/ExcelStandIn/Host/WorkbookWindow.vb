@@ -70,6 +70,7 @@ Namespace StandIn.Host
             shownText.Clear()
             Try
                 If grid.IsCurrentCellInEditMode Then grid.CancelEdit() : grid.EndEdit()
+                Dim shownSheet = sheet
                 sheet = session.ActiveSheet
                 Dim names = session.VisibleSheets().Select(Function(s) s.Name).ToList()
                 If Not names.SequenceEqual(tabs.TabPages.Cast(Of TabPage)().Select(Function(p) p.Text)) Then
@@ -83,7 +84,8 @@ Namespace StandIn.Host
                 Dim lastCol = Math.Min(XLHelper.MaxColumnNumber, If(used Is Nothing, 1, used.RangeAddress.LastAddress.ColumnNumber) + 5)
                 rowMap = Enumerable.Range(1, lastRow).Where(Function(r) Not sheet.XL.Row(r).IsHidden).ToArray()
                 colMap = Enumerable.Range(1, lastCol).Where(Function(c) Not sheet.XL.Column(c).IsHidden).ToArray()
-                grid.Rows.Clear()
+                ' Excel keeps the scroll position when cells of the sheet shown change: its rows stay.
+                If sheet IsNot shownSheet Then grid.Rows.Clear()
                 grid.ColumnCount = colMap.Length
                 For i = 0 To colMap.Length - 1
                     grid.Columns(i).HeaderText = XLHelper.GetColumnLetterFromNumber(colMap(i))
@@ -114,7 +116,11 @@ Namespace StandIn.Host
                     If rowMap(i) < f.RowNumber OrElse rowMap(i) > l.RowNumber Then Continue For
                     For j = 0 To colMap.Length - 1
                         If colMap(j) < f.ColumnNumber OrElse colMap(j) > l.ColumnNumber Then Continue For
-                        If first Is Nothing Then first = grid(j, i) : grid.CurrentCell = first
+                        If first Is Nothing Then
+                            first = grid(j, i)
+                            ' Setting the current cell scrolls to it: a repaint of the same selection doesn't.
+                            If grid.CurrentCellAddress <> New Point(j, i) Then grid.CurrentCell = first
+                        End If
                         grid(j, i).Selected = True
                     Next
                 Next
@@ -179,7 +185,11 @@ Namespace StandIn.Host
             If updating Then Return
             Dim name = sheet.Name, row = rowMap(e.RowIndex), col = colMap(e.ColumnIndex)
             Dim text = If(e.Value Is Nothing, "", e.Value.ToString())
-            BeginInvoke(New Action(Sub() session.EditCell(name, row, col, text)))
+            ' Excel's Enter has moved the selection on (the grid's current cell) before the Change event.
+            BeginInvoke(New Action(Sub()
+                                       PushSelection()
+                                       session.EditCell(name, row, col, text)
+                                   End Sub))
         End Sub
 
         Private Sub OnCellMouseDown(sender As Object, e As DataGridViewCellMouseEventArgs)
