@@ -947,9 +947,9 @@ Class SharedInitializationClass
 			.Range("C30").Value = My.Resources.TitleSht6_2_2
 			.Range("F30").Value = My.Resources.TitleSht6_2_3
 
-			' Columns E to H are shown, then one of each pair is hidden by language: E and H for
+			' Columns D to H are shown, then one of each pair is hidden by language: E and H for
 			' Japanese, D and G otherwise.
-			.Columns("E:H").Hidden = False
+			.Columns("D:H").Hidden = False
 			If CultureLang = Lang_ja Then
 				.Columns("E").Hidden = True
 				.Columns("H").Hidden = True

@@ -497,19 +497,19 @@ Partial Public NotInheritable Class ThisWorkbook
                     ' saved so Excel does not ask again. Cancel keeps the workbook open.
                     Case Windows.Forms.DialogResult.Yes
                         MyApp.StatusBar = False
-                        InstMenuBase.Close()
-                        InstMenuAnl.Close()
-                        InstMenuWbsMain.Close()
-                        InstMenuWbsTask.Close()
+                        InstMenuBase?.Close()
+                        InstMenuAnl?.Close()
+                        InstMenuWbsMain?.Close()
+                        InstMenuWbsTask?.Close()
                         MyBook.Save()
                     Case Windows.Forms.DialogResult.Cancel
                         Cancel = True
                     Case Windows.Forms.DialogResult.No
                         MyApp.StatusBar = False
-                        InstMenuBase.Close()
-                        InstMenuAnl.Close()
-                        InstMenuWbsMain.Close()
-                        InstMenuWbsTask.Close()
+                        InstMenuBase?.Close()
+                        InstMenuAnl?.Close()
+                        InstMenuWbsMain?.Close()
+                        InstMenuWbsTask?.Close()
                         MyBook.Saved = True
                 End Select
             End If

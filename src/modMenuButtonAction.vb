@@ -301,11 +301,11 @@ Class ButtonOfLevelUpDownEvent
 
         UnProtectSheet(WbsSheet)
 
-        Dim rngSel As Range = MyApp.Selection
+        Dim rngSel As Range = TryCast(MyApp.Selection, Range)
 
         ' Only the first cell of the selection is checked. A selection that starts at WbsRowSt,
         ' the dummy start row, is left unchanged.
-        If rngSel.Column <> WbsTask Or rngSel.Row <= WbsRowSt Then
+        If rngSel Is Nothing OrElse (rngSel.Column <> WbsTask Or rngSel.Row <= WbsRowSt) Then
             'タスクエリア以外はコントロールを戻す
         Else
             Dim iCnt As Integer = 0
@@ -322,7 +322,7 @@ Class ButtonOfLevelUpDownEvent
             Next
         End If
 
-        rngSel.Dispose()
+        rngSel?.Dispose()
 
         ProtectSheet(WbsSheet)
 
@@ -337,9 +337,9 @@ Class ButtonOfLevelUpDownEvent
 
         UnProtectSheet(WbsSheet)
 
-        Dim rngSel As Range = MyApp.Selection
+        Dim rngSel As Range = TryCast(MyApp.Selection, Range)
 
-        If rngSel.Column <> WbsTask Or rngSel.Row <= WbsRowSt Then
+        If rngSel Is Nothing OrElse (rngSel.Column <> WbsTask Or rngSel.Row <= WbsRowSt) Then
             'タスクエリア以外はコントロールを戻す
         Else
             Dim iCnt As Integer = 0
@@ -354,7 +354,7 @@ Class ButtonOfLevelUpDownEvent
             Next
         End If
 
-        rngSel.Dispose()
+        rngSel?.Dispose()
 
         ProtectSheet(WbsSheet)
 

@@ -146,6 +146,8 @@ Public Class StartupTests
             Assert.True(CBool(Own(s, "SharedCalendarDialogFunction", "FP_InitAboutCalendar")))
             Assert.Equal("ja-JP", Threading.Thread.CurrentThread.CurrentCulture.Name)
             Assert.Equal({"月", "人日"}, {Cell(s, "Base", "C5"), Cell(s, "Base", "C6")})
+            ' The Japanese pair (D, G) is shown again, the English one (E, H) hidden.
+            Assert.Equal({False, True, False, True}, {"D1", "E1", "G1", "H1"}.Select(Function(a) CBool(Sheet(s, "Description").Range(a).EntireColumn.Hidden)).ToArray())
             Finish(s, "Yes")
             Threading.Thread.CurrentThread.CurrentCulture = before
             Threading.Thread.CurrentThread.CurrentUICulture = beforeUI
