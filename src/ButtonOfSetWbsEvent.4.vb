@@ -348,11 +348,11 @@ Partial Friend Class ButtonOfSetWbsEvent
                 If CultureLang = Lang_ja Then
                     mOfsLabel = mOfsLabel & "週"
                 Else
-                    If i = 1 Then
+                    If i Mod 10 = 1 And i Mod 100 <> 11 Then
                         mOfsLabel = mOfsLabel & "st"
-                    ElseIf i = 2 Then
+                    ElseIf i Mod 10 = 2 And i Mod 100 <> 12 Then
                         mOfsLabel = mOfsLabel & "nd"
-                    ElseIf i = 3 Then
+                    ElseIf i Mod 10 = 3 And i Mod 100 <> 13 Then
                         mOfsLabel = mOfsLabel & "rd"
                     Else
                         mOfsLabel = mOfsLabel & "th"

@@ -28,6 +28,8 @@ Partial Class ButtonOfSetWbsEvent
             wkFirstDateTmp = DateDiff("d", CalFirstDate, CostCnfDate)
         Else
             wkTmp = CDate(SheetWCells(wbs_row + 1, WbsEd))
+            ' An end after the cost confirmation date is not reached yet, so the span stops there.
+            If wkTmp > CostCnfDate Then wkTmp = CostCnfDate
             wkFirstDateTmp = DateDiff("d", CalFirstDate, wkTmp)
             ' With a known end before the base week, the totals go into the end week, progress
             ' becomes 1 and the base-week column is emptied; the gap loop then stops short of the
@@ -156,7 +158,11 @@ Partial Class ButtonOfSetWbsEvent
             Else
                 '完成型sisan base
                 SheetWCells(i, WbsWl) = w1
-                ' These are the dates already in the row, not aStDay and aEdDay.
+                ' Other parents take their children's span; the first WBS row keeps its own dates.
+                If i <> WbsRowSt Then
+                    SheetWCells(i, WbsSt) = aStDay
+                    SheetWCells(i, WbsEd) = aEdDay
+                End If
                 wkiFirstDay = SheetWCells(i, WbsSt)
                 wkiEdDay = SheetWCells(i, WbsEd)
 
@@ -238,13 +244,14 @@ ChkIntp:
                     wkiFirstDay = SheetWCells(i + 1, WbsSt)
                     iFirstDay = DateDiff("d", CalFirstDate, wkiFirstDay)
                     If iFirstDay >= 0 Then
-                        ' An unfinished actual span runs to the cost confirmation date, capped at
-                        ' the calendar finish.
+                        ' An unfinished actual span, or one ending after the cost confirmation
+                        ' date, runs to that date, capped at the calendar finish.
                         If IsDate(SheetWCells(i + 1, WbsEd)) = False Then
                             wkiEdDay = CostCnfDate
                         Else
                             wkiEdDay = SheetWCells(i + 1, WbsEd)
                         End If
+                        If wkiEdDay > CostCnfDate Then wkiEdDay = CostCnfDate
 
                         If wkiEdDay > CalFinishDate Then wkiEdDay = CalFinishDate
 

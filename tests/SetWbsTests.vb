@@ -210,6 +210,12 @@ Public Class SetWbsTests
             Near(10, Cell(s, "EVM1", "G13"))
             Near(0.3333, Cell(s, "WBS", "S8"))
             Assert.Null(Cell(s, "WBS", "Q8"))                            ' Task B not finished
+            ' Actual ends after the status date: the weekly actuals stop at the status week, for
+            ' Task A (interpolated before it) and for the project once all its tasks have ends.
+            Put(s, "WBS", "Q10", #4/22/2024#, "P12", #4/8/2024#, "Q12", #4/9/2024#, "R12", 2)
+            SetWbs(s).AssertDone()
+            Row(s, "EVM1", "F12", 5.625, 9, Nothing, Nothing)
+            Row(s, "EVM1", "F9", 5.625, 11, Nothing, Nothing)
         Finally
             Finish(s)
         End Try
@@ -403,8 +409,9 @@ Public Class SetWbsTests
         End Try
     End Sub
 
-    ' Rule: parents roll up their children. A "Phase" (level 1) holds Task A and Task B (level 2):
-    ' numbers 1, 1.1, 1.2, its member cells are cleared, and its figures equal R0's project row.
+    ' Rule: parents roll up their children. A "Phase" (level 1, no dates of its own) holds Task A
+    ' and Task B (level 2): numbers 1, 1.1, 1.2, its member cells are cleared, and its dates and
+    ' figures equal R0's project row.
     <Fact>
     Public Sub Rules_ParentRollsUpChildren()
         Dim s = StartTrial()
@@ -413,7 +420,7 @@ Public Class SetWbsTests
             Dim w = Sheet(s, "WBS")
             w.Unprotect()
             w.Range("A11:S12").Copy(w.Range("A13")) : w.Range("A9:S10").Copy(w.Range("A11"))
-            w.Range("G9").Value = "Phase" : w.Range("Q9").Value = #4/26/2024#
+            w.Range("G9").Value = "Phase" : w.Range("P9:Q9").ClearContents()
             w.Range("G11").IndentLevel = 2 : w.Range("G13").IndentLevel = 2
             w.Protect()
             SetWbs(s, Rebuilt, "OK").AssertDone()
