@@ -91,7 +91,13 @@ Partial Friend Class ButtonOfSetWbsEvent
             Else
                 same = 0
                 RngCalendar = .Range(.Cells(SharedCommonClass.WbsRowSt - 4, SharedCommonClass.WbsGntSt), .Cells(SharedCommonClass.WbsRowSt - 4, SharedCommonClass.WbsGntEd))
-                vArray = RngCalendar.Value
+                If RngCalendar.Count = 1 Then
+                    ' A one-day project gives a single cell, whose value is no array.
+                    vArray = Array.CreateInstance(GetType(Object), {1, 1}, {1, 1})
+                    vArray(1, 1) = RngCalendar.Value
+                Else
+                    vArray = RngCalendar.Value
+                End If
                 ' A holiday row whose width differs from CalHolidayArray means columns were added
                 ' or removed, so the calendar is rebuilt.
                 If (UBound(vArray, 2) - LBound(vArray, 2) <> UBound(SharedCommonClass.CalHolidayArray) - LBound(SharedCommonClass.CalHolidayArray)) Then

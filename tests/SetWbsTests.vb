@@ -177,6 +177,10 @@ Public Class SetWbsTests
             s.EditCell("WBS", 7, 16, "4/1/2024") : s.EditCell("WBS", 7, 17, "4/26/2024")
             SetWbs(s).AssertDone()
             Near(0.2667, Cell(s, "WBS", "S7"))
+            ' A one-day project, run again once its calendar is built.
+            s.EditCell("WBS", 7, 16, "4/26/2024")
+            SetWbs(s, Rebuilt, "OK", "outside the project period", "OK").AssertDone()
+            SetWbs(s, "outside the project period", "OK").AssertDone()
         Finally
             Finish(s)
         End Try
