@@ -389,8 +389,9 @@ Partial Friend Class ButtonOfSetWbsEvent
                             For TmpCnt3 = 1 To TmpCnt2
                                 TmpDbl1 = TmpDbl1 + CType(.Cells(TmpCnt1, WbsM1Wl + (TmpCnt3 - 1) * 4).Value, Double)
                             Next
-                            ' The sum is compared exactly, with no tolerance.
-                            If TmpDbl1 <> CDbl(.Cells(TmpCnt1, WbsWl).Value) Then
+                            ' The sum is compared with a small tolerance, since decimal fractions
+                            ' such as 0.1 + 0.2 do not add up exactly in binary.
+                            If Math.Abs(TmpDbl1 - CDbl(.Cells(TmpCnt1, WbsWl).Value)) > 0.001 Then
                                 .Cells(TmpCnt1, WbsMemCol).Interior.Color = RedColor1
                                 SetWbsWarning2 = True
                             End If

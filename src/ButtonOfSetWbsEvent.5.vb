@@ -97,7 +97,9 @@ Partial Friend Class ButtonOfSetWbsEvent
         ' -------------------------------------------------------------------
         SharedCommonClass.SetUsedRange(sheet2, 0, 0, Sheet2Row, Sheet2Col)
         With sheet2
-            Sheet2Cells = .Range(.Cells(1, 1), .Cells(sRowEvm, sColEvm)).Value
+            ' Recorded blocks may lie below sheet1's last block, and sheet1's weeks may reach past
+            ' the recorded ones, so the array covers both.
+            Sheet2Cells = .Range(.Cells(1, 1), .Cells(Math.Max(Sheet2Row, sRowEvm), Math.Max(Sheet2Col, sColEvm))).Value
         End With
 
         ' -------------------------------------------------------------------

@@ -37,7 +37,6 @@ Partial Friend Class ButtonOfSetWbsEvent
 
         ' PreFlag becomes 1 only when the cost date lies before the date in D2 of the second
         ' sheet. diffPc stays 0 when that cell holds no date.
-        Dim oldPreFlag As Integer = PreFlag
         PreFlag = 0
         If IsDate(Sheet2Cells(2, 4)) = True Then
             PreEvmDate = CDate(Sheet2Cells(2, 4))
@@ -89,9 +88,9 @@ Partial Friend Class ButtonOfSetWbsEvent
                             Sheet1Cells(Row1, Col1) = Sheet2Cells(jh_found + Row1 - evmRow, Col1)
                         Next
                     Next
-                    ' oldPreFlag holds the value from the previous run, since PreFlag was reset
-                    ' above. The highest cumulative value up to the cost week is the latest one.
-                    If oldPreFlag = 1 Then
+                    ' In this run's provisional mode the highest cumulative value up to the cost
+                    ' week is the latest one.
+                    If PreFlag = 1 Then
                         valPvacev = 0
                         valPvavc = 0
                         For Col2 = evmColV To 1 Step -1

@@ -7,7 +7,8 @@ Imports StandIn.Host
 
 Public Class ActualsTests
 
-    ' B0: No records nothing; Yes: EVM2 snapshot, WBS record numbers, history row 8 (R0 figures).
+    ' B0: No records nothing; Yes: EVM2 snapshot, WBS record numbers, history row 8 (R0 figures);
+    ' a task's record is still read after an earlier task is deleted.
     <Fact>
     Public Sub J31_RecordActualsFromTheWbsMenu()
         Dim s = StartTrial()
@@ -21,13 +22,26 @@ Public Class ActualsTests
             Assert.Equal(#4/10/2024#, Cell(s, "EVM2", "D2"))
             Assert.Equal({5.0, 8.0, 5.625, 9.0, 4.375, 7.0}, {"F8", "G8", "F9", "G9", "F10", "G10"}.Select(Function(a) CDbl(Cell(s, "EVM2", a))))
             Assert.Equal({"0", "1", ""}, {"D7", "D9", "D11"}.Select(Function(a) "" & Cell(s, "WBS", a)))
+            ' Task C (block 4) recorded with actuals, then Task B deleted: Task C's record lies
+            ' below the new last block of EVM1.
+            Dim w = Sheet(s, "WBS")
+            w.Unprotect() : w.Range("A11:S12").Copy(w.Range("A13"))
+            w.Range("G13").Value = "Task C" : w.Range("P14").Value = #4/8/2024# : w.Range("R14").Value = 2 : w.Protect()
+            PressMenu(s, "Button2", "Record the actual", "Yes").AssertDone()
+            Assert.True(s.RightClick("WBS", 11, 7))
+            Dim strips = CType(GetType(ToolStripManager).GetField("toolstrips", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), IEnumerable)
+            CType(strips.Cast(Of WeakReference)().Select(Function(x) TryCast(x.Target, ContextMenuStrip)).Last(Function(m) m IsNot Nothing AndAlso m.Visible).Items("CBMenuItem3"), ToolStripMenuItem).PerformClick()
+            Assert.Equal({"Task C", "3"}, {"G11", "D11"}.Select(Function(a) "" & Cell(s, "WBS", a)))
+            PressMenu(s, "Button1").AssertDone()
+            Assert.Equal(2.0, CDbl(Cell(s, "EVM1", "G15")))
         Finally
             Finish(s)
         End Try
     End Sub
 
     ' Same date: row overwritten; later date: appended; earlier than the record: refused; after a
-    ' reset an earlier date overwrites the first later row and drops the rows after it.
+    ' reset an earlier date overwrites the first later row and drops the rows after it; a Set WBS
+    ' after a provisional one keeps the typed actuals.
     <Fact>
     Public Sub J31_RecordRefusedOrOverwritingHistory()
         Dim s = StartTrial()
@@ -51,6 +65,13 @@ Public Class ActualsTests
             Assert.Equal({2.0, #4/12/2024#, 10.0}, {"B9", "C9", "G9"}.Select(Function(a) Cell(s, "History", a)))
             Assert.Null(Cell(s, "History", "B10"))
             Assert.Equal(#4/10/2024#, Cell(s, "History", "C8"))
+            ' A provisional Set WBS, then one at the record date: the typed actual workload stands.
+            SetCnf(s, #4/10/2024#)
+            PressMenu(s, "Button1").AssertDone()
+            SetCnf(s, #4/12/2024#)
+            s.EditCell("WBS", 10, 18, "9.5")
+            PressMenu(s, "Button1").AssertDone()
+            Assert.Equal(9.5, CDbl(Cell(s, "WBS", "R10")))
         Finally
             Finish(s)
         End Try
