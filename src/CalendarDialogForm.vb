@@ -472,8 +472,8 @@ Friend Class CalendarDialogForm
         If yearmin < g_cnsYearFrom Or yearmin > yearmax Then '変更 2021/04/09
             MessageOut(My.Resources.MsgCalendarForm_1, MessageBoxButtons.OK, Me.Text, MessageBoxIcon.Exclamation)
             ' An out-of-range date falls back to the date of the selected cell, so the view stays
-            ' on the previously chosen day.
-            g_FormDate1 = g_tblDateLabel(g_CurPos).Hiduke
+            ' on the previously chosen day; before the first view it falls back to today.
+            g_FormDate1 = If(g_tblDateLabel(g_CurPos).Hiduke = Nothing, Date.Today, g_tblDateLabel(g_CurPos).Hiduke)
         End If
 
         g_intCurYear = g_FormDate1.Year

@@ -109,7 +109,7 @@ Public Class WbsEditTests
 
     ' Double-click on a WBS date cell: the calendar once the window manager has activated it (a
     ' shown one again: once its Activated handler has read the cell).
-    Private Shared Function Calendar(s As StandIn.Host.HostSession, row As Integer, col As Integer, Optional cal As Form = Nothing) As Form
+    Private Shared Function Calendar(s As StandIn.Host.HostSession, row As Integer, col As Integer, Optional cal As Form = Nothing, Optional message As String = Nothing) As Form
         Dim fired = False
         Dim h As EventHandler = Sub(o, e) fired = True
         If cal IsNot Nothing Then AddHandler cal.Activated, h
@@ -122,6 +122,7 @@ Public Class WbsEditTests
         Dim r = g.GetCellDisplayRectangle(c.ColumnIndex, c.RowIndex, False)
         Dim f As Form = Nothing
         Using d As New UserDialogs()
+            If message IsNot Nothing Then d.Answer(message, "OK")
             For Each clicks In {1, 2}
                 Dim m As New MouseEventArgs(MouseButtons.Left, clicks, r.X + 4, r.Y + 4, 0)
                 CallPrivate(g, "OnMouseDown", m)
@@ -212,7 +213,13 @@ Public Class WbsEditTests
     Public Sub J13_CalendarYearMonthListsAndRangeCheck()
         Dim s = StartR0()
         Try
-            Dim cal = Calendar(s, 3, 6)
+            ' Shown first for a date before 1947: the range message (which hides it), then today.
+            Dim w = Sheet(s, "WBS")
+            w.Unprotect() : w.Range("F3").Value = #1/1/1940# : w.Protect()
+            Dim cal = Calendar(s, 3, 6, message:="Only dates from 1947")
+            Assert.Equal(Date.Today.ToString("d MMM yyyy"), PickedDay(cal))
+            w.Unprotect() : w.Range("F3").Value = #4/10/2024# : w.Protect()
+            Calendar(s, 3, 6, cal)
             Click(Ctl(Of Label)(cal, "LBL_YEAR"))
             Dim years = Ctl(Of ComboBox)(cal, "CBO_YEAR")
             Assert.True(years.Visible)
