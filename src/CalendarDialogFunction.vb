@@ -545,10 +545,10 @@ Friend Class CalendarDialogFunction
             '    当月の最終日の前日なら以後の処理
             If lngCalIx = lngCalIxMax - 1 Then
                 '   翌月の1DayParameter
-                Dim lngParaIx As Integer = lngIxSyuku + 1
-                ' Only the row right after this rule in the table is examined. It counts only if
-                ' it is a day-1 rule for the next month that allows linking and covers the next
-                ' month's year.
+                Dim lngParaIx As Integer = (lngIxSyuku + 1) Mod (UBound(g_tblParamater) + 1)
+                ' Only the row right after this rule in the table is examined; after the last row,
+                ' the first row, where January's rules start. It counts only if it is a day-1 rule
+                ' for the next month that allows linking and covers the next month's year.
                 If g_tblParamater(lngParaIx).Hiduke = 1 And
                 g_tblParamater(lngParaIx).FurikaeKbn = 0 Then
                     Dim lngNextY As Integer = Year(tblCalendar(lngCalIx).Hiduke)

@@ -119,17 +119,26 @@ Public Class ActualsTests
     End Sub
 
     ' Substitute holiday after walking past two holidays (Sun 5/3/2026 -> Wed 5/6), the
-    ' in-between holiday 9/22 between the 3rd Monday 9/21 and the autumn equinox 9/23.
+    ' in-between holiday 9/22 between the 3rd Monday 9/21 and the autumn equinox 9/23, and
+    ' 12/31 between a company holiday 12/30 in the table's last row and New Year's Day.
     <Fact>
     Public Sub J34_SubstituteInBetweenAndEquinoxHolidays()
+        Dim path = NewCopy()
+        Using wb As New XLWorkbook(path)
+            Dim h = wb.Worksheet("Holidays")
+            h.Cell("A41").Value = 12 : h.Cell("B41").Value = 2 : h.Cell("C41").Value = 30 : h.Cell("D41").Value = 0
+            h.Cell("G41").Value = "年末休暇" : h.Cell("H41").Value = 2026 : h.Cell("I41").Value = 9999
+            wb.Save()
+        End Using
         Dim s As HostSession = Nothing
         Try
-            s = StartJa(NewCopy())
+            s = StartJa(path)
             EnterB0(s)
-            Dates(s, #5/1/2026#, #5/15/2026#, #9/16/2026#, #9/30/2026#, #5/12/2026#)
+            Dates(s, #5/1/2026#, #5/15/2026#, #9/16/2026#, #1/8/2027#, #5/12/2026#)
             SetWbs(s, "rebuilt", "OK").AssertDone()
             Assert.Equal({"5/3", "5/4", "5/5", "5/6"}, HolidayMarks(s, #5/3/2026#, #5/7/2026#))
             Assert.Equal({"9/21", "9/22", "9/23"}, HolidayMarks(s, #9/21/2026#, #9/24/2026#))
+            Assert.Equal({"12/30", "12/31", "1/1", "1/2", "1/3"}, HolidayMarks(s, #12/28/2026#, #1/4/2027#))
         Finally
             Finish(s)
             EndJa()
