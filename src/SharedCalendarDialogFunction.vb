@@ -144,7 +144,7 @@ Friend Class SharedCalendarDialogFunction
             ' Rows are ordered by column A, then by the key in column K.
             .Range("$A$3:$K$" & CStr(lngRow)).Sort(.Range("$A$3"), NetOffice.ExcelApi.Enums.XlSortOrder.xlAscending _
                                                  , .Range("$K$3"), Nothing, NetOffice.ExcelApi.Enums.XlSortOrder.xlAscending _
-                                                 , NetOffice.ExcelApi.Enums.XlYesNoGuess.xlNo _
+                                                 , Nothing, Nothing, NetOffice.ExcelApi.Enums.XlYesNoGuess.xlNo _
                                                  , Nothing, Nothing _
                                                  , NetOffice.ExcelApi.Enums.Constants.xlTopToBottom _
                                                  , NetOffice.ExcelApi.Enums.XlSortMethodOld.xlCodePage)
