@@ -331,6 +331,7 @@ Friend Class CalendarDialogFunction
             ' Fewer than one data row is treated as an empty sheet.
             If lngParaRowMax < 3 Then
                 strMSG = "「" & SharedCommonClass.HolidaySettingSheet & "」シートに有効内容が登録されていません。"
+                SharedCommonClass.ProtectSheet(SharedCommonClass.HolidaySettingSheet)
                 SharedCalendarDialogFunction.MsgBoxJP(strMSG, 16, g_cnsTitle)
                 Exit Function
             End If
@@ -343,6 +344,7 @@ Friend Class CalendarDialogFunction
             Loop
 
             If strMSG <> "" Then
+                SharedCommonClass.ProtectSheet(SharedCommonClass.HolidaySettingSheet)
                 SharedCalendarDialogFunction.MsgBoxJP(strMSG, 16, g_cnsTitle)
                 Exit Function
             End If
