@@ -209,17 +209,24 @@ Public Class WbsEditTests
         End Try
     End Sub
 
+    ' Shown first (a new session) for a date before 1947: the range message, then today.
+    <Fact>
+    Public Sub J13_CalendarFirstShownForADateBefore1947()
+        Dim s = StartTrial()
+        Try
+            Dim w = Sheet(s, "WBS")
+            w.Unprotect() : w.Range("F3").Value = #1/1/1940# : w.Protect()
+            Assert.Equal(Date.Today.ToString("d MMM yyyy"), PickedDay(Calendar(s, 3, 6, message:="Only dates from 1947")))
+        Finally
+            Finish(s)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub J13_CalendarYearMonthListsAndRangeCheck()
         Dim s = StartR0()
         Try
-            ' Shown first for a date before 1947: the range message (which hides it), then today.
-            Dim w = Sheet(s, "WBS")
-            w.Unprotect() : w.Range("F3").Value = #1/1/1940# : w.Protect()
-            Dim cal = Calendar(s, 3, 6, message:="Only dates from 1947")
-            Assert.Equal(Date.Today.ToString("d MMM yyyy"), PickedDay(cal))
-            w.Unprotect() : w.Range("F3").Value = #4/10/2024# : w.Protect()
-            Calendar(s, 3, 6, cal)
+            Dim cal = Calendar(s, 3, 6)
             Click(Ctl(Of Label)(cal, "LBL_YEAR"))
             Dim years = Ctl(Of ComboBox)(cal, "CBO_YEAR")
             Assert.True(years.Visible)
