@@ -112,6 +112,9 @@ Friend Class ContextMenuForm
                         srcLim = tarSt
                     End If
                 End If
+            ElseIf (srcLim - copRowSt + 1) Mod StepNo <> 0 Then
+                ' A copy is rounded up to whole blocks likewise.
+                srcLim = srcLim + StepNo - (srcLim - copRowSt + 1) Mod StepNo
             End If
             ' Copies run to the last Gantt column, or at least to WbsGntSt when WbsGntEd lies
             ' before it.
@@ -208,12 +211,12 @@ Exit_Sub:
             addrEd = UBound(slicedRange)
             ' Each part looks like "R5C3" and the row is the digits between R and C. For
             ' "R5C3:R8C10" the rows are 5 to 8; a single cell "R5C3" spans one whole block, 5 to 5
-            ' + StepNo - 1.
+            ' + StepNo - 1. Whole rows ("R5:R8") have no C part; whole columns ("C3") give row 0.
             For i = addrSt To addrEd
                 rowAddr = slicedRange(i)
-                rowAddr = Mid(rowAddr, 1, InStr(rowAddr, "C") - 1)
+                rowAddr = Mid(rowAddr, 1, InStr(rowAddr & "C", "C") - 1)
                 rowAddr = Mid(rowAddr, InStr(rowAddr, "R") + 1)
-                cellRow = CInt(rowAddr)
+                cellRow = Val(rowAddr)
                 If i = addrSt Then
                     copiedRowSt = cellRow
                     copiedRowEd = cellRow + StepNo - 1

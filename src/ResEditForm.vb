@@ -60,8 +60,8 @@ NextPrj:
 
         ' With no member selected the dialog closes without saving.
         If CmbBoxRes.SelectedIndex >= 0 Then
-            If IsDate(TxtBoxRStart.Text) = False Or IsDate(TxtBoxREnd.Text) = False Then
-                ' Unparsable dates leave the dialog open with no message.
+            If IsDate(TxtBoxRStart.Text) = False Or IsDate(TxtBoxREnd.Text) = False Or IsNumeric(TxtBoxRWL.Text) = False Then
+                ' Unparsable dates or workload leave the dialog open with no message.
                 Exit Sub
             End If
 

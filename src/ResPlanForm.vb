@@ -183,8 +183,8 @@ Friend Class ResPlanForm
             End If
 
             '-- Check work force if entered wh is over than basic
-            '-- schedule
-            If oldWl <> totalWl Then
+            '-- schedule (to 6 decimals: a sum of decimal fractions is rarely exact in binary)
+            If Math.Round(totalWl - oldWl, 6) <> 0 Then
                 SharedCommonClass.MessageOut(My.Resources.MsgResPlanForm_1, _
                         MessageBoxButtons.OK, "Confirm", _
                         MessageBoxIcon.Exclamation)

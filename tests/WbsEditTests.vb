@@ -327,16 +327,24 @@ Public Class WbsEditTests
                                    Assert.True(e.Visible)
                                    Typed(ed, "4/15/2024", "later than the task's end", "Yes")
                                    Assert.Equal("4/15/2024", ed.Text)
-                                   Ctl(Of TextBox)(e, "TxtBoxRWL").Text = "10"
+                                   ' An empty workload is refused like an unparsable date.
+                                   Ctl(Of TextBox)(e, "TxtBoxRWL").Text = ""
+                                   PressIn(e, "CmdBtnOK")
+                                   Assert.True(e.Visible)
+                                   Ctl(Of TextBox)(e, "TxtBoxRWL").Text = "9.7"
                                End Sub)
+                    ' 9.7 + 0.1 + 0.2 is the task's 10 although its binary sum is not.
+                    Edit(f, 1, Sub(e) Ctl(Of TextBox)(e, "TxtBoxRWL").Text = "0.1")
+                    Edit(f, 2, Sub(e) Ctl(Of TextBox)(e, "TxtBoxRWL").Text = "0.2")
                     PressIn(f, "CmdBtnOK", "adjusted to the members' dates", "OK")
                 End Sub,
                 Sub() s.DoubleClick("WBS", 9, 10))
-            Assert.Equal({3.0, "Alice", #4/1/2024#, #4/15/2024#, 10.0, "M3", #4/15/2024#, 3.0}, {"J9", "K9", "L9", "M9", "N9", "S9", "Y9", "A4"}.Select(Function(a) V(s, a)))
+            Assert.Equal({3.0, "Alice", #4/1/2024#, #4/15/2024#, 9.7, "M3", #4/15/2024#, 3.0}, {"J9", "K9", "L9", "M9", "N9", "S9", "Y9", "A4"}.Select(Function(a) V(s, a)))
             ' Deleting a member: with two left, the unused third block goes from the sheet.
             OnModal("ResPlanForm", Sub(f)
                                        Ctl(Of ListView)(f, "LstBoxRes").Items(2).Selected = True
                                        PressIn(f, "CmdBtnDelete")
+                                       Edit(f, 1, Sub(e) Ctl(Of TextBox)(e, "TxtBoxRWL").Text = "0.3")
                                        PressIn(f, "CmdBtnOK")
                                    End Sub, Sub() s.DoubleClick("WBS", 9, 10))
             Assert.Equal({2.0, "Bob", "Plan", #4/15/2024#, 2.0}, {"J9", "O9", "S9", "U9", "A4"}.Select(Function(a) V(s, a)))
@@ -422,7 +430,17 @@ Public Class WbsEditTests
             Menu(s, 11, 7, 1, "Copy whole task rows", "OK")
             Sheet(s, "WBS").Range("G7").Copy()
             Menu(s, 11, 7, 1, "Copy whole task rows", "OK")
+            Sheet(s, "WBS").Columns(7).Copy()
+            Menu(s, 11, 7, 1, "Copy whole task rows", "OK")
             Assert.Equal(16.0, V(s, "A3"))
+            ' Whole sheet rows copied; three copied rows are rounded up to whole blocks.
+            s.Select("WBS", "9:10")
+            Menu(s, 9, 7, 4)
+            s.Select("WBS", "G11")
+            Menu(s, 11, 7, 1)
+            Sheet(s, "WBS").Range("G9:G11").Copy()
+            Menu(s, 11, 7, 1)
+            Assert.Equal({"Task A", Nothing, "Task A", "Task B", 22.0}, {"G11", "G14", "G15", "G21", "A3"}.Select(Function(a) V(s, a)))
         Finally
             Finish(s)
         End Try
