@@ -354,6 +354,9 @@ Public Class WbsEditTests
                 End Sub,
                 Sub() s.DoubleClick("WBS", 9, 10))
             Assert.Equal({3.0, "Alice", #4/1/2024#, #4/15/2024#, 9.7, "M3", #4/15/2024#, 3.0}, {"J9", "K9", "L9", "M9", "N9", "S9", "Y9", "A4"}.Select(Function(a) V(s, a)))
+            ' Set WBS takes that sum as the task's workload too: no mismatch, J9 not red.
+            SetWbs(s).AssertDone()
+            Assert.NotEqual(255, CInt(Sheet(s, "WBS").Range("J9").Interior.Color))
             ' Deleting a member: with two left, the unused third block goes from the sheet.
             OnModal("ResPlanForm", Sub(f)
                                        Ctl(Of ListView)(f, "LstBoxRes").Items(2).Selected = True
