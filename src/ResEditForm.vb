@@ -152,7 +152,7 @@ NextPrj:
                 End If
             ElseIf dtmEd > TaskEd Then
                 msgboxRtn = MessageOut(My.Resources.MsgResEditForm_4 & vbNewLine & My.Resources.MsgResEditForm_3, MessageBoxButtons.YesNo, "Confirm", MessageBoxIcon.Warning)
-                If msgboxRtn <> DialogResult.Yes Then
+                If msgboxRtn = DialogResult.Yes Then
                     If CultureLang = Lang_ja Then
                         TxtBoxREnd.Text = TaskEd.ToString("yyyy/MM/dd")
                     Else

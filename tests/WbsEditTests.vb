@@ -331,7 +331,7 @@ Public Class WbsEditTests
                     PressIn(f, "CmdBtnOK", "must add up", "OK")
                     Assert.True(f.Visible)
                     ' Dates: a start before the task's is replaced on Yes, an end before the start is
-                    ' refused on OK, a later end is kept on Yes.
+                    ' refused on OK, a later end is kept on No.
                     Edit(f, 0, Sub(e)
                                    Dim st = Ctl(Of TextBox)(e, "TxtBoxRStart"), ed = Ctl(Of TextBox)(e, "TxtBoxREnd")
                                    Typed(st, "3/29/2024", "earlier than the task's start", "Yes")
@@ -339,7 +339,7 @@ Public Class WbsEditTests
                                    Typed(ed, "3/30/2024", "end date is earlier", "OK")
                                    PressIn(e, "CmdBtnOK", "end date is earlier", "OK")
                                    Assert.True(e.Visible)
-                                   Typed(ed, "4/15/2024", "later than the task's end", "Yes")
+                                   Typed(ed, "4/15/2024", "later than the task's end", "No")
                                    Assert.Equal("4/15/2024", ed.Text)
                                    ' An empty workload is refused like an unparsable date.
                                    Ctl(Of TextBox)(e, "TxtBoxRWL").Text = ""
