@@ -82,7 +82,7 @@ Public Class WbsEditTests
     End Sub
 
     ' Right-click on a WBS cell and a choice from the menu it shows (item 1 insert ... 5 paste).
-    Private Shared Sub Menu(s As StandIn.Host.HostSession, row As Integer, col As Integer, item As Integer, ParamArray answers As String())
+    Friend Shared Sub Menu(s As StandIn.Host.HostSession, row As Integer, col As Integer, item As Integer, ParamArray answers As String())
         Answering(Sub()
                       Assert.True(s.RightClick("WBS", row, col))
                       Dim strips = CType(GetType(ToolStripManager).GetField("toolstrips", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), IEnumerable)
