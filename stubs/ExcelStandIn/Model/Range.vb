@@ -1,6 +1,6 @@
 ' Stand-in for NetOffice.ExcelApi.Range (a block of cells, a list of rows or a list of columns of a
-' worksheet): addressing, values and formulas with Excel's rules. Range.2.vb holds formats and the
-' row/column operations.
+' worksheet): addressing, values and formulas with Excel's rules. Range.FormatsAndEdits.vb holds
+' formats and the row/column operations.
 Imports System.Globalization
 Imports System.Linq
 Imports System.Text.RegularExpressions
