@@ -1,4 +1,4 @@
-' J31-J34: record and reset actuals, the analysis level filter, the Japanese holiday table.
+' Record and reset actuals, the analysis level filter, the Japanese holiday table.
 Imports System.Globalization
 Imports System.Reflection
 Imports System.Threading
@@ -7,13 +7,13 @@ Imports StandIn.Host
 
 Public Class ActualsTests
 
-    ' B0: No records nothing; Yes: EVM2 snapshot, WBS record numbers, history row 8 (R0 figures);
+    ' Sample project: No records nothing; Yes: EVM2 snapshot, WBS record numbers, history row 8;
     ' a task's record is still read after an earlier task is deleted.
     <Fact>
-    Public Sub J31_RecordActualsFromTheWbsMenu()
+    Public Sub RecordActualsFromTheWbsMenu()
         Dim s = StartTrial()
         Try
-            EnterB0(s)
+            EnterSampleProject(s)
             PressMenu(s, "Button2", "Record the actual", "No").AssertDone()
             Assert.Null(Cell(s, "EVM2", "D2"))
             PressMenu(s, "Button2", "Record the actual", "Yes", "rebuilt", "OK").AssertDone()
@@ -41,10 +41,10 @@ Public Class ActualsTests
     ' reset an earlier date overwrites the first later row and drops the rows after it; a Set WBS
     ' after a provisional one keeps the typed actuals.
     <Fact>
-    Public Sub J31_RecordRefusedOrOverwritingHistory()
+    Public Sub RecordRefusedOrOverwritingHistory()
         Dim s = StartTrial()
         Try
-            EnterB0(s)
+            EnterSampleProject(s)
             PressMenu(s, "Button2", "Record the actual", "Yes", "rebuilt", "OK").AssertDone()
             PressMenu(s, "Button2", "Record the actual", "Yes").AssertDone()
             Assert.Null(Cell(s, "History", "B9"))
@@ -77,10 +77,10 @@ Public Class ActualsTests
 
     ' No record: no question; No keeps the record; Yes clears WBS D and EVM2 D2, history kept.
     <Fact>
-    Public Sub J32_ResetRecordedActuals()
+    Public Sub ResetRecordedActuals()
         Dim s = StartTrial()
         Try
-            EnterB0(s)
+            EnterSampleProject(s)
             PressMenu(s, "Button3").AssertDone()
             PressMenu(s, "Button2", "Record the actual", "Yes", "rebuilt", "OK").AssertDone()
             PressMenu(s, "Button3", "Clear the recorded", "No").AssertDone()
@@ -98,10 +98,10 @@ Public Class ActualsTests
 
     ' Task B indented to level 2: item 1 hides its analysis row (10), item 0 shows it again.
     <Fact>
-    Public Sub J33_LevelComboFiltersAnalysisRows()
+    Public Sub LevelComboFiltersAnalysisRows()
         Dim s = StartTrial()
         Try
-            EnterB0(s)
+            EnterSampleProject(s)
             s.Select("WBS", "G11")
             Press("MenuOfWbsSheetTaskForm", "Button6")
             SetWbs(s, "rebuilt", "OK", "Continue", "Yes").AssertDone()
@@ -120,12 +120,12 @@ Public Class ActualsTests
 
     ' ja-JP, project 1 Apr - 10 May 2024: 4/29, 5/3-5/5 and the substitute 5/6 for Sunday 5/5.
     <Fact>
-    Public Sub J34_JapaneseHolidaysBecomeHolidayColumnsAndRedDays()
+    Public Sub JapaneseHolidaysBecomeHolidayColumnsAndRedDays()
         Dim s As HostSession = Nothing
         Try
             s = StartJa(NewCopy())
             Assert.Equal(NetOffice.ExcelApi.Enums.XlSheetVisibility.xlSheetVisible, Sheet(s, "Holidays").Visible)
-            EnterB0(s)
+            EnterSampleProject(s)
             Dates(s, #4/1/2024#, #4/12/2024#, #4/15/2024#, #5/10/2024#, #5/7/2024#)
             SetWbs(s, "rebuilt", "OK").AssertDone()
             Assert.Equal({"4/29", "5/3", "5/4", "5/5", "5/6"}, HolidayMarks(s, #4/29/2024#, #5/7/2024#))
@@ -141,7 +141,7 @@ Public Class ActualsTests
     ' in-between holiday 9/22 between the 3rd Monday 9/21 and the autumn equinox 9/23, and
     ' 12/31 between a company holiday 12/30 in the table's last row and New Year's Day.
     <Fact>
-    Public Sub J34_SubstituteInBetweenAndEquinoxHolidays()
+    Public Sub SubstituteInBetweenAndEquinoxHolidays()
         Dim path = NewCopy()
         Using wb As New XLWorkbook(path)
             Dim h = wb.Worksheet("Holidays")
@@ -152,7 +152,7 @@ Public Class ActualsTests
         Dim s As HostSession = Nothing
         Try
             s = StartJa(path)
-            EnterB0(s)
+            EnterSampleProject(s)
             Dates(s, #5/1/2026#, #5/15/2026#, #9/16/2026#, #1/8/2027#, #5/12/2026#)
             SetWbs(s, "rebuilt", "OK").AssertDone()
             Assert.Equal({"5/3", "5/4", "5/5", "5/6"}, HolidayMarks(s, #5/3/2026#, #5/7/2026#))
@@ -167,7 +167,7 @@ Public Class ActualsTests
     ' Bad rows in the copy's table: every row error in the start-up message, and the next Set
     ' WBS marks only the weekends.
     <Fact>
-    Public Sub J34_BadHolidayRowsReportedAndTableNotUsed()
+    Public Sub BadHolidayRowsReportedAndTableNotUsed()
         Dim path = NewCopy()
         Using wb As New XLWorkbook(path)
             Dim h = wb.Worksheet("Holidays")
@@ -179,7 +179,7 @@ Public Class ActualsTests
             s = StartJa(path, "祝日判定処理", "OK")
             Assert.Equal("3行目：「月」が数値ではありません。" & vbNewLine & "4行目：「月」の値が有効範囲外です。" & vbNewLine &
                          "5行目：「[固定値]日」は入力不要です。" & vbNewLine & "6行目：「祝日名」が入力されていません。", startMessages(0))
-            EnterB0(s)
+            EnterSampleProject(s)
             Dates(s, #4/1/2024#, #4/12/2024#, #4/15/2024#, #5/10/2024#, #5/7/2024#)
             SetWbs(s, "rebuilt", "OK").AssertDone()
             Assert.Equal({"5/4", "5/5"}, HolidayMarks(s, #4/29/2024#, #5/7/2024#))
@@ -215,7 +215,7 @@ Public Class ActualsTests
         w.Unprotect() : w.Range("CnfDate").Value = d : w.Protect()
     End Sub
 
-    ' Project and task dates of B0 moved: Task A st..aEd, Task B bSt..ed, status date cnf.
+    ' Project and task dates of the sample project moved: Task A st..aEd, Task B bSt..ed, status date cnf.
     Private Shared Sub Dates(s As HostSession, st As Date, aEd As Date, bSt As Date, ed As Date, cnf As Date)
         Dim w = Sheet(s, "WBS")
         w.Unprotect()

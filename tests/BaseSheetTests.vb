@@ -1,4 +1,4 @@
-' J05-J11: the base sheet (resources, calendar and report weekday, unit, colours, initialize).
+' The base sheet (resources, calendar and report weekday, unit, colours, initialize).
 Imports NetOffice.ExcelApi.Enums
 
 Public Class BaseSheetTests
@@ -31,10 +31,10 @@ Public Class BaseSheetTests
     End Function
 
     <Fact>
-    Public Sub J05_EditingNamesCompactsTheList()
+    Public Sub EditingNamesCompactsTheList()
         Dim s = StartTrial()
         Try
-            EnterB0(s)
+            EnterSampleProject(s)
             Using d As New UserDialogs()
                 Assert.True(s.EditCell("Base", 15, 4, "Dev"))
                 Assert.True(s.EditCell("Base", 17, 4, "X"))
@@ -72,8 +72,8 @@ Public Class BaseSheetTests
     End Sub
 
     <Fact>
-    Public Sub J06_AssignedNamesAreLockedWhenBaseIsActivated()
-        Dim s = StartR0()
+    Public Sub AssignedNamesAreLockedWhenBaseIsActivated()
+        Dim s = StartSampleProjectAfterSetWbs()
         Try
             s.ActivateSheet("Base")
             Using d As New UserDialogs()
@@ -89,10 +89,10 @@ Public Class BaseSheetTests
         End Try
     End Sub
 
-    ' J06 unlock of a name no longer assigned, then J05 moving a locked row up with its flag.
+    ' Unlock of a name no longer assigned, then moving a locked row up with its flag.
     <Fact>
     Public Sub UnassignedNameIsUnlockedAndLocksMoveWithTheirRows()
-        Dim s = StartR0()
+        Dim s = StartSampleProjectAfterSetWbs()
         Try
             s.ActivateSheet("Base")
             Assert.True(Locked(s, "C13") AndAlso Locked(s, "C14"))
@@ -121,10 +121,10 @@ Public Class BaseSheetTests
     End Sub
 
     <Fact>
-    Public Sub J07_CalendarFirstWeekdayFollowsTheSetting()
+    Public Sub CalendarFirstWeekdayFollowsTheSetting()
         Dim s = StartTrial()
         Try
-            EnterB0(s)
+            EnterSampleProject(s)
             For Each c In {New With {.Day = "Mon", .First = "LBL_MON", .Cell1 = "1"}, New With {.Day = "Sun", .First = "LBL_SUN", .Cell1 = "31"}}
                 Assert.True(s.EditCell("Base", 4, 3, c.Day))
                 Assert.True(s.DoubleClick("WBS", 3, 6))        ' status date 2024-04-10: April 2024
@@ -140,8 +140,8 @@ Public Class BaseSheetTests
     End Sub
 
     <Fact>
-    Public Sub J08_ReportWeekdayRecomputesTheWeeks()
-        Dim s = StartR0()
+    Public Sub ReportWeekdayRecomputesTheWeeks()
+        Dim s = StartSampleProjectAfterSetWbs()
         Try
             Assert.True(s.EditCell("Base", 5, 3, "Wed"))
             SetWbs(s).AssertDone()
@@ -161,8 +161,8 @@ Public Class BaseSheetTests
     End Function
 
     <Fact>
-    Public Sub J09_CostUnitRewritesTheHeaders()
-        Dim s = StartR0()
+    Public Sub CostUnitRewritesTheHeaders()
+        Dim s = StartSampleProjectAfterSetWbs()
         Try
             Assert.EndsWith("(Person-day)", CStr(Cell(s, "WBS", "R4")))
             Assert.True(s.EditCell("Base", 6, 3, "Person-month"))
@@ -176,10 +176,10 @@ Public Class BaseSheetTests
         End Try
     End Sub
 
-    ' J08/J09 after a record: both changes are refused and the cells put back.
+    ' Report weekday and cost unit after a record: both changes are refused and the cells put back.
     <Fact>
     Public Sub WeekdayAndUnitChangesAreRefusedAfterARecord()
-        Dim s = StartR0()
+        Dim s = StartSampleProjectAfterSetWbs()
         Try
             Record()
             Using d As New UserDialogs()
@@ -199,8 +199,8 @@ Public Class BaseSheetTests
     End Sub
 
     <Fact>
-    Public Sub J10_SwatchColoursAreReadBySetWbsAndTheGantt()
-        Dim s = StartR0()
+    Public Sub SwatchColoursAreReadBySetWbsAndTheGantt()
+        Dim s = StartSampleProjectAfterSetWbs()
         Try
             Dim b = Sheet(s, "Base")                     ' the user's fill colour on the swatches (protection allows formatting)
             b.Range("F4").Interior.Color = 65535         ' TL0 yellow
@@ -219,8 +219,8 @@ Public Class BaseSheetTests
     End Sub
 
     <Fact>
-    Public Sub J11_InitializeClearsTheWorkbook()
-        Dim s = StartR0()
+    Public Sub InitializeClearsTheWorkbook()
+        Dim s = StartSampleProjectAfterSetWbs()
         Try
             Record()
             Using d As New UserDialogs()                       ' Bob joins Task A: a second member block

@@ -1,5 +1,5 @@
-' J22-J30: the WBS main menu's "Set WBS" button on fixture B0 (notes/jobs.md 0.2) and its variants;
-' figures hand-computed in the notes (R0) or below.
+' The WBS main menu's "Set WBS" button on the sample project and its variants; figures
+' hand-computed beforehand or below.
 Imports System.Reflection
 Imports NetOffice.ExcelApi
 Imports StandIn.Host
@@ -69,8 +69,8 @@ Public Class SetWbsTests
     End Function
 
     <Fact>
-    Public Sub J22_StructureCheckNumbersTasksAndStopsOnError()
-        Dim s = StartR0()
+    Public Sub StructureCheckNumbersTasksAndStopsOnError()
+        Dim s = StartSampleProjectAfterSetWbs()
         Try
             Row(s, "WBS", "A7", "Y", 0, 0, Nothing, 1, "0", "Project X")
             Row(s, "WBS", "A9", Nothing, 1, 1, Nothing, 2, "1", "Task A")
@@ -103,10 +103,10 @@ Public Class SetWbsTests
     End Sub
 
     <Fact>
-    Public Sub J23_DateAndWorkloadChecksMarkCellsAndStop()
+    Public Sub DateAndWorkloadChecksMarkCellsAndStop()
         Dim s = StartTrial()
         Try
-            EnterB0(s)
+            EnterSampleProject(s)
             ' Member workloads (8) no longer add up to the task's 10.
             Put(s, "WBS", "N9", 8)
             SetWbs(s, Rebuilt, "OK", "do not add up", "OK").AssertDone()
@@ -141,8 +141,8 @@ Public Class SetWbsTests
     End Sub
 
     <Fact>
-    Public Sub J24_ProjectCalendarBuildsGanttHeaderAndReportWeeks()
-        Dim s = StartR0()
+    Public Sub ProjectCalendarBuildsGanttHeaderAndReportWeeks()
+        Dim s = StartSampleProjectAfterSetWbs()
         Try
             Assert.Equal("Apr 2024", Cell(s, "WBS", "T4"))
             Assert.Null(Cell(s, "WBS", "U4"))
@@ -187,8 +187,8 @@ Public Class SetWbsTests
     End Sub
 
     <Fact>
-    Public Sub J25_WeeklyEvmValuesAndProgress()
-        Dim s = StartR0()
+    Public Sub WeeklyEvmValuesAndProgress()
+        Dim s = StartSampleProjectAfterSetWbs()
         Try
             ' EVM1 blocks of 3 rows (PV, AC, EV) from row 8, weeks from F: project, Task A, Task B.
             Row(s, "EVM1", "F8", 5, 8, 18, 30)
@@ -226,8 +226,8 @@ Public Class SetWbsTests
     End Sub
 
     <Fact>
-    Public Sub J26_GanttBars()
-        Dim s = StartR0()
+    Public Sub GanttBars()
+        Dim s = StartSampleProjectAfterSetWbs()
         Try
             For Each c In {"T", "X", "AA", "AE"}
                 Assert.Equal(BarP, Fill(s, "WBS", c & "9"))              ' Task A plan Apr 1-12
@@ -258,8 +258,8 @@ Public Class SetWbsTests
     End Sub
 
     <Fact>
-    Public Sub J27_ProgressLineWithDelayAndLeadArrows()
-        Dim s = StartR0()
+    Public Sub ProgressLineWithDelayAndLeadArrows()
+        Dim s = StartSampleProjectAfterSetWbs()
         Try
             Dim shapes = Sheet(s, "WBS").Shapes
             ' Delay of 1.0 working day for the project (row 8) and Task A (row 10): PV 8, EV 7,
@@ -291,8 +291,8 @@ Public Class SetWbsTests
     End Sub
 
     <Fact>
-    Public Sub J28_EvmGraphTableAndChart()
-        Dim s = StartR0()
+    Public Sub EvmGraphTableAndChart()
+        Dim s = StartSampleProjectAfterSetWbs()
         Try
             Row(s, "Graph", "C4", 1, 2, 3, 4, 5, Nothing)
             Row(s, "Graph", "C5", #4/1/2024#, #4/7/2024#, #4/10/2024#, #4/21/2024#, #4/26/2024#)
@@ -313,8 +313,8 @@ Public Class SetWbsTests
     End Sub
 
     <Fact>
-    Public Sub J29_WorkloadByMemberAndWeek()
-        Dim s = StartR0()
+    Public Sub WorkloadByMemberAndWeek()
+        Dim s = StartSampleProjectAfterSetWbs()
         Try
             Row(s, "Workload", "H3", "1st", "2nd", "3rd", "4th", Nothing)
             Row(s, "Workload", "H4", #4/1/2024#, #4/8/2024#, #4/15/2024#, #4/22/2024#)
@@ -337,8 +337,8 @@ Public Class SetWbsTests
     End Sub
 
     <Fact>
-    Public Sub J30_AnalysisTable()
-        Dim s = StartR0()
+    Public Sub AnalysisTable()
+        Dim s = StartSampleProjectAfterSetWbs()
         Try
             Assert.Equal(#4/10/2024#, CDate(Cell(s, "Analysis", "D2")))
             ' Project: BAC 30, PV 8, AC 9, EV 7; CV -2, CPI 7/9, SV -1, SPI 7/8, TCPI 23/21, 23/22;
@@ -366,7 +366,7 @@ Public Class SetWbsTests
     Public Sub Rules_AnalysisStatusOfLateIdleAndFinishedTasks()
         Dim s = StartTrial()
         Try
-            EnterB0(s)
+            EnterSampleProject(s)
             Put(s, "WBS", "F3", #4/17/2024#)
             SetWbs(s, Rebuilt, "OK").AssertDone()
             Row(s, "Analysis", "H9", 10, 10, 9, 7, -2, 0.7778, -3, 0.7, "Late", "Late", 3, 12, -2)
@@ -397,7 +397,7 @@ Public Class SetWbsTests
     Public Sub Rules_StatusDateInFirstWeekInterpolatesFromTaskStart()
         Dim s = StartTrial()
         Try
-            EnterB0(s)
+            EnterSampleProject(s)
             Put(s, "WBS", "F3", #4/3/2024#)
             SetWbs(s, Rebuilt, "OK").AssertDone()
             Row(s, "EVM1", "F11", 3, 10, Nothing)
@@ -415,12 +415,12 @@ Public Class SetWbsTests
 
     ' Rule: parents roll up their children. A "Phase" (level 1, no dates of its own) holds Task A
     ' and Task B (level 2): numbers 1, 1.1, 1.2, its member cells are cleared, and its dates and
-    ' figures equal R0's project row.
+    ' figures equal the sample project's project row.
     <Fact>
     Public Sub Rules_ParentRollsUpChildren()
         Dim s = StartTrial()
         Try
-            EnterB0(s)
+            EnterSampleProject(s)
             Dim w = Sheet(s, "WBS")
             w.Unprotect()
             w.Range("A11:S12").Copy(w.Range("A13")) : w.Range("A9:S10").Copy(w.Range("A11"))
@@ -451,7 +451,7 @@ Public Class SetWbsTests
     Public Sub Rules_TaskOutsideProjectIsRefused()
         Dim s = StartTrial()
         Try
-            EnterB0(s)
+            EnterSampleProject(s)
             Put(s, "WBS", "Q11", #4/30/2024#, "M11", #4/30/2024#)
             Dim d = SetWbs(s, Rebuilt, "OK", "outside the project period", "OK")
             d.AssertDone()
@@ -469,7 +469,7 @@ Public Class SetWbsTests
     ' Yes runs through with the longer period.
     <Fact>
     Public Sub Rules_TasksNotSpanningProjectAskFirst()
-        Dim s = StartR0()
+        Dim s = StartSampleProjectAfterSetWbs()
         Try
             Assert.True(s.EditCell("WBS", 7, 17, "4/30/2024"))
             Dim d = SetWbs(s, Rebuilt, "OK", "do not cover the whole project period", "No")

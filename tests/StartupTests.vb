@@ -1,4 +1,4 @@
-' J01-J04: start-up, licence and trial, closing, menus that follow the sheet.
+' Start-up, licence and trial, closing, menus that follow the sheet.
 ' The trial tests start the program on other days: the process's clock is moved (its local time
 ' zone offset) the way the user's computer date differs between two starts.
 Imports System.Globalization
@@ -95,7 +95,7 @@ Public Class StartupTests
     End Function
 
     <Fact>
-    Public Sub J01_StartupPreparesTheSheets()
+    Public Sub StartupPreparesTheSheets()
         Dim path = NewCopy()
         Dim b = Book(path)
         CType(b.Sheets("EVM1"), Worksheet).Visible = XlSheetVisibility.xlSheetVisible
@@ -131,7 +131,7 @@ Public Class StartupTests
 
     ' A workbook saved after an English start is relabelled at a Japanese start, and back.
     <Fact>
-    Public Sub J01_JapaneseStartShowsTheHolidaySheet()
+    Public Sub JapaneseStartShowsTheHolidaySheet()
         Dim before = Threading.Thread.CurrentThread.CurrentCulture
         Dim beforeUI = Threading.Thread.CurrentThread.CurrentUICulture
         Dim path = NewCopy()
@@ -164,7 +164,7 @@ Public Class StartupTests
 
     ' A wrong (and an empty) key: its message and the dialog again; Cancel then starts the trial.
     <Fact>
-    Public Sub J02_WrongKeyThenTrialStarts()
+    Public Sub WrongKeyThenTrialStarts()
         Dim path = NewCopy()
         Dim s As HostSession = Nothing
         Try
@@ -197,7 +197,7 @@ Public Class StartupTests
     ' a start on an earlier date than the last one stops (clock set back). Both stops quit without
     ' a save prompt and leave A1 empty.
     <Fact>
-    Public Sub J02_TrialCountsDaysAndStops()
+    Public Sub TrialCountsDaysAndStops()
         Dim path = NewCopy()
         Dim s As HostSession = Nothing
         Try
@@ -218,7 +218,7 @@ Public Class StartupTests
     ' Trial dates that cannot be read (the salt in B1 lost) and a workbook whose A1 belongs to
     ' another machine: their message, then the host quits without a save prompt; A1 is kept.
     <Fact>
-    Public Sub J02_UnreadableDatesAndOtherMachineStop()
+    Public Sub UnreadableDatesAndOtherMachineStop()
         Dim path = NewCopy()
         Dim s = StartTrial(path)
         Try
@@ -244,7 +244,7 @@ Public Class StartupTests
 
     ' Cancel keeps the window, No closes without saving, Yes saves.
     <Fact>
-    Public Sub J03_ClosingAsksToSave()
+    Public Sub ClosingAsksToSave()
         Dim path = NewCopy()
         Dim s = StartTrial(path)
         Try
@@ -272,7 +272,7 @@ Public Class StartupTests
 
     ' Each sheet shows its own panels and hides the others' on every tab change.
     <Fact>
-    Public Sub J04_MenusFollowTheSheet()
+    Public Sub MenusFollowTheSheet()
         Dim s = StartTrial()
         Try
             Assert.Equal("WbsMain WbsTask", Panels())

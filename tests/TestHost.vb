@@ -1,5 +1,5 @@
 ' Test helper: starts the program as a user does (the host's start on a fresh copy of the shipped
-' workbook, the trial started from the licence form), enters the scenario fixture B0 of the notes
+' workbook, the trial started from the licence form), enters the sample project
 ' and presses the floating menu buttons.
 Imports System.IO
 Imports System.Reflection
@@ -48,9 +48,9 @@ Public Module TestHost
         Return Sheet(s, sheetName).Range(address).Value
     End Function
 
-    ' Fixture B0 (notes/jobs.md 0.2): two resources, a project with tasks A and B, status date
-    ' 2024-04-10. Locked cells are entered the way the notes allow: with protection lifted.
-    Public Sub EnterB0(s As HostSession)
+    ' The sample project: two resources, a project with tasks A and B, status date
+    ' 2024-04-10. Locked cells are entered with protection lifted.
+    Public Sub EnterSampleProject(s As HostSession)
         Dim bs = Sheet(s, "Base")
         bs.Unprotect()
         bs.Range("C13").Value = "Alice" : bs.Range("C14").Value = "Bob"
@@ -69,10 +69,10 @@ Public Module TestHost
         w.Protect()
     End Sub
 
-    ' Fixture B0 after one Set WBS (reference result R0), its rebuilt-calendar message answered.
-    Public Function StartR0() As HostSession
+    ' The sample project after one Set WBS, its rebuilt-calendar message answered.
+    Public Function StartSampleProjectAfterSetWbs() As HostSession
         Dim s = StartTrial()
-        EnterB0(s)
+        EnterSampleProject(s)
         SetWbs(s, "have been rebuilt", "OK").AssertDone()
         Return s
     End Function

@@ -1,4 +1,4 @@
-' J12-J21: editing the WBS by hand, the calendar and resource dialogs, task levels, the level filter,
+' Editing the WBS by hand, the calendar and resource dialogs, task levels, the level filter,
 ' the right-click menu and the holiday marks of the Gantt header.
 Imports System.Drawing
 Imports System.Reflection
@@ -144,8 +144,8 @@ Public Class WbsEditTests
     End Function
 
     <Fact>
-    Public Sub J12_TypedWbsDataIsValidatedAndLockedCellsRefused()
-        Dim s = Reopened(StartR0())
+    Public Sub TypedWbsDataIsValidatedAndLockedCellsRefused()
+        Dim s = Reopened(StartSampleProjectAfterSetWbs())
         Try
             Using d As New UserDialogs()
                 d.Answer("Enter a workload of 0 or more.", "Cancel").Answer("Enter a progress between 0 and 1", "Cancel").Answer("protected sheet", "OK")
@@ -166,8 +166,8 @@ Public Class WbsEditTests
     End Sub
 
     <Fact>
-    Public Sub J13_DoubleClickOnDateCellsPicksWithTheCalendar()
-        Dim s = StartR0()
+    Public Sub DoubleClickOnDateCellsPicksWithTheCalendar()
+        Dim s = StartSampleProjectAfterSetWbs()
         Try
             ' The same calendar shown modally for a member's date, before and after the cells' use.
             Dim memberDate = Sub(k As Keys) OnModal("ResPlanForm", Sub(f) Edit(f, 0, Sub(e) OnModal("CalendarDialogForm", Sub(c)
@@ -211,7 +211,7 @@ Public Class WbsEditTests
 
     ' Shown first (a new session) for a date before 1947: the range message, then today.
     <Fact>
-    Public Sub J13_CalendarFirstShownForADateBefore1947()
+    Public Sub CalendarFirstShownForADateBefore1947()
         Dim s = StartTrial()
         Try
             Dim w = Sheet(s, "WBS")
@@ -223,8 +223,8 @@ Public Class WbsEditTests
     End Sub
 
     <Fact>
-    Public Sub J13_CalendarYearMonthListsAndRangeCheck()
-        Dim s = StartR0()
+    Public Sub CalendarYearMonthListsAndRangeCheck()
+        Dim s = StartSampleProjectAfterSetWbs()
         Try
             Dim cal = Calendar(s, 3, 6)
             Click(Ctl(Of Label)(cal, "LBL_YEAR"))
@@ -262,8 +262,8 @@ Public Class WbsEditTests
     End Sub
 
     <Fact>
-    Public Sub J14_ResourcePlanDialogAssignsMembers()
-        Dim s = StartR0()
+    Public Sub ResourcePlanDialogAssignsMembers()
+        Dim s = StartSampleProjectAfterSetWbs()
         Try
             OnModal("ResPlanForm",
                 Sub(f)
@@ -299,8 +299,8 @@ Public Class WbsEditTests
     End Sub
 
     <Fact>
-    Public Sub J14_ResourceDialogsRefuseBadEntries()
-        Dim s = StartR0()
+    Public Sub ResourceDialogsRefuseBadEntries()
+        Dim s = StartSampleProjectAfterSetWbs()
         Try
             Dim bs = Sheet(s, "Base")
             bs.Unprotect()
@@ -378,8 +378,8 @@ Public Class WbsEditTests
     End Sub
 
     <Fact>
-    Public Sub J15_IndentAndOutdentChangeTaskLevels()
-        Dim s = StartR0()
+    Public Sub IndentAndOutdentChangeTaskLevels()
+        Dim s = StartSampleProjectAfterSetWbs()
         Try
             Dim w = Sheet(s, "WBS")
             s.Select("WBS", "G11")
@@ -402,8 +402,8 @@ Public Class WbsEditTests
     End Sub
 
     <Fact>
-    Public Sub J16_LevelFilterHidesAndShowsTaskBlocks()
-        Dim s = StartR0()
+    Public Sub LevelFilterHidesAndShowsTaskBlocks()
+        Dim s = StartSampleProjectAfterSetWbs()
         Try
             Dim w = Sheet(s, "WBS")
             Dim shown = Function() Enumerable.Range(7, 6).Where(Function(r) Not CBool(w.Rows(r).Hidden)).ToArray()
@@ -430,8 +430,8 @@ Public Class WbsEditTests
     End Sub
 
     <Fact>
-    Public Sub J17_InsertBlankOrCopiedBlocks()
-        Dim s = StartR0()
+    Public Sub InsertBlankOrCopiedBlocks()
+        Dim s = StartSampleProjectAfterSetWbs()
         Try
             ' One selected row is rounded up to a whole block.
             s.Select("WBS", "G11")
@@ -464,8 +464,8 @@ Public Class WbsEditTests
     End Sub
 
     <Fact>
-    Public Sub J18_AppendBlocksAfterTheLastRow()
-        Dim s = StartR0()
+    Public Sub AppendBlocksAfterTheLastRow()
+        Dim s = StartSampleProjectAfterSetWbs()
         Try
             s.Select("WBS", "G9")
             Menu(s, 9, 7, 2)
@@ -482,8 +482,8 @@ Public Class WbsEditTests
     End Sub
 
     <Fact>
-    Public Sub J19_DeleteBlocksButNotParentsOrTasksWithActuals()
-        Dim s = StartR0()
+    Public Sub DeleteBlocksButNotParentsOrTasksWithActuals()
+        Dim s = StartSampleProjectAfterSetWbs()
         Try
             s.Select("WBS", "G7")
             Menu(s, 7, 7, 3, "cannot be deleted", "OK")
@@ -500,8 +500,8 @@ Public Class WbsEditTests
     End Sub
 
     <Fact>
-    Public Sub J20_CopyAndPasteValues()
-        Dim s = StartR0()
+    Public Sub CopyAndPasteValues()
+        Dim s = StartSampleProjectAfterSetWbs()
         Try
             Dim w = Sheet(s, "WBS")
             Dim fmt = w.Range("R13").NumberFormat
@@ -525,8 +525,8 @@ Public Class WbsEditTests
     End Sub
 
     <Fact>
-    Public Sub J21_HolidayMarksAreTakenByTheNextSetWbs()
-        Dim s = StartR0()
+    Public Sub HolidayMarksAreTakenByTheNextSetWbs()
+        Dim s = StartSampleProjectAfterSetWbs()
         Try
             Answering(Sub() Assert.True(s.EditCell("WBS", 3, 23, "x")))
             SetWbs(s).AssertDone()
