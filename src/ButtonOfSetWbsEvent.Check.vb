@@ -54,7 +54,7 @@ Partial Friend Class ButtonOfSetWbsEvent
         Dim TmpMsg As DialogResult
         Dim TmpMsg1 As String
         Dim MsgBoxFlg As Boolean
-        Dim VioletColor0 As Integer = RGB(0, 0, 0)
+        Dim BlackColor0 As Integer = RGB(0, 0, 0)
         Dim RedColor1 As Integer = RGB(255, 0, 0)
         Dim OrangeColor1 As Integer = RGB(255, 140, 0)
 
@@ -152,7 +152,7 @@ Partial Friend Class ButtonOfSetWbsEvent
 
                 .Range(.Cells(TmpCnt1, WbsNo), .Cells(TmpCnt1 + StepNo - 1, WbsNo)).ClearContents()
 
-                .Range(.Cells(TmpCnt1, WbsNo), .Cells(TmpCnt1 + StepNo - 1, WbsNo)).Font.Color = VioletColor0
+                .Range(.Cells(TmpCnt1, WbsNo), .Cells(TmpCnt1 + StepNo - 1, WbsNo)).Font.Color = BlackColor0
 
                 .Range(.Cells(TmpCnt1, WbsPlnAct), .Cells(TmpCnt1 + StepNo - 1, WbsPlnAct)).Value = .Range(.Cells(WbsRowSt, WbsPlnAct), .Cells(WbsRowSt + StepNo - 1, WbsPlnAct)).Value
 
