@@ -18,7 +18,7 @@ Partial Friend Class ButtonOfSetWbsEvent
         Dim ArrayCal As Object(,)
         Dim MaxRow As Integer
         Dim MaxCol As Integer
-        Dim CellHeight As Integer
+        Dim CellColor As Integer
         Dim ProgRate As Integer
         Dim ProgPos As Integer
         Dim ProgMax As Integer
@@ -53,7 +53,7 @@ Partial Friend Class ButtonOfSetWbsEvent
                 Exit Sub
             End If
             'Return color value of WBS Seq 
-            CellHeight = .Cells(WbsRowSt - 3, WbsSeq).Interior.Color
+            CellColor = .Cells(WbsRowSt - 3, WbsSeq).Interior.Color
             topRow = 1
             holRow = 3
             startRow = WbsRowSt - 3
@@ -113,7 +113,7 @@ Partial Friend Class ButtonOfSetWbsEvent
             With .Range(.Cells(startRow, WbsGntSt), .Cells(startRow, WbsGntEd))
                 ' This runs after the reset above has set the interior to automatic, so the month
                 ' row takes the fill color read from the WbsSeq header cell on that same row.
-                .Interior.Color = CellHeight
+                .Interior.Color = CellColor
             End With
 
             'セルの背景色設定（日付下部）
