@@ -14,7 +14,7 @@ Partial Friend Class ButtonOfSetWbsEvent
     Private Sub SetDailyCalendar()
 
         Dim myWbsSheet As Worksheet
-        Dim TwoRows As Range
+        Dim HeaderRows As Range
         Dim ArrayCal As Object(,)
         Dim MaxRow As Integer
         Dim MaxCol As Integer
@@ -33,7 +33,7 @@ Partial Friend Class ButtonOfSetWbsEvent
         Dim colorBlack As Integer = RGB(0, 0, 0)
         Dim colorRed As Integer = RGB(255, 0, 0)
         Dim AryRow As Integer
-        Dim ratRow As Integer
+        Dim ProgBox As Integer
         Dim topRow As Integer
         Dim holRow As Integer
         Dim startRow As Integer, endRow As Integer
@@ -190,21 +190,21 @@ Partial Friend Class ButtonOfSetWbsEvent
             Next i
 
             '日付部分のデータ作成
-            TwoRows = .Range(.Cells(holRow, WbsGntSt), .Cells(endRow, WbsGntEd))
+            HeaderRows = .Range(.Cells(holRow, WbsGntSt), .Cells(endRow, WbsGntEd))
             ' The header block is read in one call, filled in memory and written back in one call
             ' after the loop. Rows 1-4 of this 1-based array are written, so WbsRowSt must be at
             ' least 7; with 7, sheet rows 3, 4, 5 and 6 hold holiday, month label, weekday and day
             ' number.
-            ArrayCal = TwoRows.Value
+            ArrayCal = HeaderRows.Value
             ProgRate = 0
             ProgMax = WbsGntEd - WbsGntSt + 1
             ProgPos = WbsGntSt
             For i = WbsGntSt To WbsGntEd
                 ' Calculate for StatusBar
                 ProgRate = i - WbsGntSt + 1
-                ratRow = CalcProgress(ProgRate, ProgMax)
+                ProgBox = CalcProgress(ProgRate, ProgMax)
                 ' Update statusbar
-                MyApp.StatusBar = My.Resources.Resources.TextCalendarHandler_1 & StrDup(ratRow, CharRectBlack) & StrDup(MaxBox - ratRow, CharRectWhite)
+                MyApp.StatusBar = My.Resources.Resources.TextCalendarHandler_1 & StrDup(ProgBox, CharRectBlack) & StrDup(MaxBox - ProgBox, CharRectWhite)
 
                 ' CalHolidayArray and CalDayNoArray are 0-based by day offset from CalFirstDate,
                 ' while ArrayCal columns are 1-based; ProgRate - 1 and i - WbsGntSt are the same
@@ -284,8 +284,8 @@ Partial Friend Class ButtonOfSetWbsEvent
             MyApp.StatusBar = False
 
             'ワークシートへの値設定 Set daily calendar to worksheet
-            TwoRows.Value = ArrayCal
-            TwoRows.Dispose()
+            HeaderRows.Value = ArrayCal
+            HeaderRows.Dispose()
 
             'オブジェクトの後始末
             Erase ArrayCal
