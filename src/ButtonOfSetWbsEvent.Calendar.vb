@@ -210,7 +210,7 @@ Partial Friend Class ButtonOfSetWbsEvent
         Dim RepDay As Integer
         Dim RepDayNo As Integer = 0
         Dim RepCount As Integer = 0
-        Dim worerr As Integer
+        Dim wrkInt As Integer
 
         SharedCommonClass.ReportWeek1 = 0
         Dim wbsSht As NetOffice.ExcelApi.Worksheet = SharedCommonClass.MyBook.Sheets(SharedCommonClass.WbsSheet)
@@ -230,11 +230,11 @@ Partial Friend Class ButtonOfSetWbsEvent
                 ' This gives weekday numbers 1 = Sunday to 7 = Saturday, because CalFirstWeekDay
                 ' comes from Weekday with its default Sunday start. Mod 7 yields 0 for Saturday,
                 ' so 0 is mapped back to 7.
-                worerr = (SharedCommonClass.CalFirstWeekDay + TrTotal) Mod 7
-                If worerr = 0 Then
-                    worerr = 7
+                wrkInt = (SharedCommonClass.CalFirstWeekDay + TrTotal) Mod 7
+                If wrkInt = 0 Then
+                    wrkInt = 7
                 End If
-                If (worerr = 1 Or worerr = 7) Then
+                If (wrkInt = 1 Or wrkInt = 7) Then
                     SharedCommonClass.CalHolidayArray(TrTotal) = 1
                 Else
                     SharedCommonClass.CalHolidayArray(TrTotal) = 0
@@ -243,7 +243,7 @@ Partial Friend Class ButtonOfSetWbsEvent
                     SharedCommonClass.CalHolidayArray(TrTotal) = 1
                 End If
 
-                RepDay = worerr
+                RepDay = wrkInt
                 ' The first reporting week starts on the first ReportDay with at least one earlier
                 ' working day. RepDayNo is increased only after this check, so the current day is
                 ' not counted. If no such day exists, ReportWeek1 stays 0.
@@ -263,9 +263,9 @@ Partial Friend Class ButtonOfSetWbsEvent
             ' = 4, 26 days give 3 full weeks plus a 5-day tail, which makes 4 weeks. The leading
             ' partial week adds 1, for 5 weeks, and ReportWeek2 is 5. An exact multiple of 7 sets
             ' ReportWeek2 to 7.
-            worerr = SharedCommonClass.CalTotalDays + 1 - SharedCommonClass.ReportWeek1
-            SharedCommonClass.ReportWeeks = worerr \ 7
-            SharedCommonClass.ReportWeek2 = worerr Mod 7
+            wrkInt = SharedCommonClass.CalTotalDays + 1 - SharedCommonClass.ReportWeek1
+            SharedCommonClass.ReportWeeks = wrkInt \ 7
+            SharedCommonClass.ReportWeek2 = wrkInt Mod 7
             If (SharedCommonClass.ReportWeek2 > 0) Then
                 SharedCommonClass.ReportWeeks += 1
             End If
