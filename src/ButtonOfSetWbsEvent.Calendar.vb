@@ -177,7 +177,7 @@ Partial Friend Class ButtonOfSetWbsEvent
                             ' The status date in D2 is cleared when the first changed day falls on
                             ' or before it, because holidays before that date have changed.
                             If IsDate(.Cells(2, 4).Value) Then
-                                If CDate(SharedCommonClass.CalFirstDate.AddDays(wrk_Max)) > CDate(.Cells(2, 4).Value) Then
+                                If SharedCommonClass.CalFirstDate.AddDays(wrk_Max) > CDate(.Cells(2, 4).Value) Then
                                 Else
                                     .Cells(2, 4).ClearContents()
                                 End If
