@@ -14,11 +14,11 @@ Partial Friend Class ButtonOfSetWbsEvent
     Private Sub SetDailyCalendar()
 
         Dim myWbsSheet As Worksheet
-        Dim TwoRows As Range
+        Dim HeaderRows As Range
         Dim ArrayCal As Object(,)
         Dim MaxRow As Integer
         Dim MaxCol As Integer
-        Dim CellHeight As Integer
+        Dim CellColor As Integer
         Dim ProgRate As Integer
         Dim ProgPos As Integer
         Dim ProgMax As Integer
@@ -33,7 +33,7 @@ Partial Friend Class ButtonOfSetWbsEvent
         Dim colorBlack As Integer = RGB(0, 0, 0)
         Dim colorRed As Integer = RGB(255, 0, 0)
         Dim AryRow As Integer
-        Dim ratRow As Integer
+        Dim ProgBox As Integer
         Dim topRow As Integer
         Dim holRow As Integer
         Dim startRow As Integer, endRow As Integer
@@ -53,7 +53,7 @@ Partial Friend Class ButtonOfSetWbsEvent
                 Exit Sub
             End If
             'Return color value of WBS Seq 
-            CellHeight = .Cells(WbsRowSt - 3, WbsSeq).Interior.Color
+            CellColor = .Cells(WbsRowSt - 3, WbsSeq).Interior.Color
             topRow = 1
             holRow = 3
             startRow = WbsRowSt - 3
@@ -113,7 +113,7 @@ Partial Friend Class ButtonOfSetWbsEvent
             With .Range(.Cells(startRow, WbsGntSt), .Cells(startRow, WbsGntEd))
                 ' This runs after the reset above has set the interior to automatic, so the month
                 ' row takes the fill color read from the WbsSeq header cell on that same row.
-                .Interior.Color = CellHeight
+                .Interior.Color = CellColor
             End With
 
             'セルの背景色設定（日付下部）
@@ -190,21 +190,21 @@ Partial Friend Class ButtonOfSetWbsEvent
             Next i
 
             '日付部分のデータ作成
-            TwoRows = .Range(.Cells(holRow, WbsGntSt), .Cells(endRow, WbsGntEd))
+            HeaderRows = .Range(.Cells(holRow, WbsGntSt), .Cells(endRow, WbsGntEd))
             ' The header block is read in one call, filled in memory and written back in one call
             ' after the loop. Rows 1-4 of this 1-based array are written, so WbsRowSt must be at
             ' least 7; with 7, sheet rows 3, 4, 5 and 6 hold holiday, month label, weekday and day
             ' number.
-            ArrayCal = TwoRows.Value
+            ArrayCal = HeaderRows.Value
             ProgRate = 0
             ProgMax = WbsGntEd - WbsGntSt + 1
             ProgPos = WbsGntSt
             For i = WbsGntSt To WbsGntEd
                 ' Calculate for StatusBar
                 ProgRate = i - WbsGntSt + 1
-                ratRow = CalcProgress(ProgRate, ProgMax)
+                ProgBox = CalcProgress(ProgRate, ProgMax)
                 ' Update statusbar
-                MyApp.StatusBar = My.Resources.Resources.TextCalendarHandler_1 & StrDup(ratRow, CharRectBlack) & StrDup(MaxBox - ratRow, CharRectWhite)
+                MyApp.StatusBar = My.Resources.Resources.TextCalendarHandler_1 & StrDup(ProgBox, CharRectBlack) & StrDup(MaxBox - ProgBox, CharRectWhite)
 
                 ' CalHolidayArray and CalDayNoArray are 0-based by day offset from CalFirstDate,
                 ' while ArrayCal columns are 1-based; ProgRate - 1 and i - WbsGntSt are the same
@@ -284,8 +284,8 @@ Partial Friend Class ButtonOfSetWbsEvent
             MyApp.StatusBar = False
 
             'ワークシートへの値設定 Set daily calendar to worksheet
-            TwoRows.Value = ArrayCal
-            TwoRows.Dispose()
+            HeaderRows.Value = ArrayCal
+            HeaderRows.Dispose()
 
             'オブジェクトの後始末
             Erase ArrayCal
