@@ -145,7 +145,6 @@ Friend Class ResPlanForm
         Dim MemEd As Date
         Dim Tempd As Date
         Dim oldWl As Double
-        Dim rslt As Double
         Dim totalWl As Double
         Dim myVarst As Boolean
         Dim myVaried As Boolean
@@ -176,8 +175,7 @@ Friend Class ResPlanForm
                     If Tempd < MemSt Then MemSt = Tempd
                     Tempd = SharedWbsFormHandler.MembEd(myRow - 1)
                     If Tempd > MemEd Then MemEd = Tempd
-                    rslt = SharedWbsFormHandler.MembWl(myRow - 1)
-                    totalWl = totalWl + rslt
+                    totalWl = totalWl + SharedWbsFormHandler.MembWl(myRow - 1)
                 Next
 
             End If
@@ -381,7 +379,7 @@ Friend Class ResPlanForm
         With FormResAdd
             '-- Put Formが表示される位置を指定する --
             .StartPosition = FormStartPosition.Manual
-            .Left = CInt(Me.Left + 100)
+            .Left = Me.Left + 100
             .Top = Me.Top
             .ShowDialog()
         End With
@@ -418,7 +416,7 @@ Friend Class ResPlanForm
                 With FormResEdit
                     '-- Put Formが表示される位置を指定する --
                     .StartPosition = FormStartPosition.Manual
-                    .Left = CInt(Me.Left + 10)
+                    .Left = Me.Left + 10
                     .Top = Me.Top
                     .ShowDialog()
                 End With
