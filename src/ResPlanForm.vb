@@ -136,7 +136,7 @@ Friend Class ResPlanForm
             e As System.EventArgs) Handles CmdBtnOK.Click
 
         Dim MySheet As NetOffice.ExcelApi.Worksheet
-        Dim LastRow As Integer
+        Dim maxMem As Integer
         Dim myCol As Integer
         Dim myRow As Integer
         Dim totalMem As Integer
@@ -262,16 +262,16 @@ Friend Class ResPlanForm
         ' zero or one member never trims.
         If SharedWbsFormHandler.MembNo > 1 And SharedWbsFormHandler.MembNo < totalMem Then
 
-            LastRow = SharedWbsFormHandler.MembNo
+            maxMem = SharedWbsFormHandler.MembNo
 
             ' Finds the largest member count used by any task. For example, with totalMem 5, this
             ' task 2 and another task 3, two blocks are deleted.
             For myRow = SharedCommonClass.WbsRowSt To SharedCommonClass.WbsRowEd Step SharedCommonClass.StepNo
                 myCol = CType(MySheet.Cells(myRow, SharedCommonClass.WbsMemCol).Value, Integer)
-                If myCol > LastRow Then LastRow = myCol
+                If myCol > maxMem Then maxMem = myCol
             Next
 
-            If LastRow < totalMem Then SharedCommonClass.DeleteMembers(totalMem - LastRow)
+            If maxMem < totalMem Then SharedCommonClass.DeleteMembers(totalMem - maxMem)
 
         End If
 
