@@ -600,18 +600,18 @@ Friend Class CalendarDialogFunction
     ''' gives 20 Mar.
     ''' </summary>
     Private Shared Sub GP_GetSyunbun(ByVal lngY As Integer, ByVal lngCalStrIx As Integer, ByVal lngIxSyuku As Integer, ByRef lngFuriDIxMax As Integer, ByRef tblFuriDIx() As G_typFuriDIx, ByRef tblCalendar() As SharedCalendarDialogFunction.G_typAboutCalendar2)
-        Dim lngDayFrom1980 As Integer = lngY - 1980
+        Dim lngYearFrom1980 As Integer = lngY - 1980
         Dim lngDay As Integer
 
         Select Case lngY
             Case Is <= 1979
                 ' Int rounds down toward negative infinity, so the division also works for years
                 ' before 1980, where the offset is negative.
-                lngDay = Int(20.8357 + 0.242194 * lngDayFrom1980 - Int(lngDayFrom1980 / 4))
+                lngDay = Int(20.8357 + 0.242194 * lngYearFrom1980 - Int(lngYearFrom1980 / 4))
             Case Is <= 2099
-                lngDay = Int(20.8431 + 0.242194 * lngDayFrom1980 - Int(lngDayFrom1980 / 4))
+                lngDay = Int(20.8431 + 0.242194 * lngYearFrom1980 - Int(lngYearFrom1980 / 4))
             Case Else
-                lngDay = Int(21.851 + 0.242194 * lngDayFrom1980 - Int(lngDayFrom1980 / 4))
+                lngDay = Int(21.851 + 0.242194 * lngYearFrom1980 - Int(lngYearFrom1980 / 4))
         End Select
 
         GP_UpdateHolidaySUB1(lngDay, "春分の日", 1, 0, lngCalStrIx, lngIxSyuku, lngFuriDIxMax, tblFuriDIx, tblCalendar)
@@ -621,16 +621,16 @@ Friend Class CalendarDialogFunction
     ''' Example for 2024: 23.2488 + 10.6565 − 11 = 22.9053, which gives 22 Sep.
     ''' </summary>
     Private Shared Sub GP_GetSyuubun(ByVal lngY As Integer, ByVal lngCalStrIx As Integer, ByVal lngIxSyuku As Integer, ByRef lngFuriDIxMax As Integer, ByRef tblFuriDIx() As G_typFuriDIx, ByRef tblCalendar() As SharedCalendarDialogFunction.G_typAboutCalendar2)
-        Dim lngDayFrom1980 As Integer = lngY - 1980
+        Dim lngYearFrom1980 As Integer = lngY - 1980
         Dim lngDay As Integer
 
         Select Case lngY
             Case Is <= 1979
-                lngDay = Int(23.2588 + 0.242194 * lngDayFrom1980 - Int(lngDayFrom1980 / 4))
+                lngDay = Int(23.2588 + 0.242194 * lngYearFrom1980 - Int(lngYearFrom1980 / 4))
             Case Is <= 2099
-                lngDay = Int(23.2488 + 0.242194 * lngDayFrom1980 - Int(lngDayFrom1980 / 4))
+                lngDay = Int(23.2488 + 0.242194 * lngYearFrom1980 - Int(lngYearFrom1980 / 4))
             Case Else
-                lngDay = Int(24.2488 + 0.242194 * lngDayFrom1980 - Int(lngDayFrom1980 / 4))
+                lngDay = Int(24.2488 + 0.242194 * lngYearFrom1980 - Int(lngYearFrom1980 / 4))
         End Select
 
         GP_UpdateHolidaySUB1(lngDay, "秋分の日", 1, 0, lngCalStrIx, lngIxSyuku, lngFuriDIxMax, tblFuriDIx, tblCalendar)
