@@ -281,15 +281,15 @@ Exit_Sub:
         Dim selectRange As Range
         Dim wsWbs As Worksheet
         Dim rngTar As Range, rngSor As Range
-        Dim tarSt As Integer, copRowSt As Integer
+        Dim copRowEd As Integer, copRowSt As Integer
         Dim srcSt As Integer, dfRow As Integer
         Dim c As Integer
         Dim existsCpy As Boolean
 
         selectRange = Nothing
-        ' tarSt receives the copied end row; here a selection may reach WbsRowMax, past the limit
+        ' copRowEd receives the copied end row; here a selection may reach WbsRowMax, past the limit
         ' InsertTask accepts.
-        If CheckCopiedRange(copRowSt, tarSt) = False Then
+        If CheckCopiedRange(copRowSt, copRowEd) = False Then
             Call MessageOut(My.Resources.TextRClickError_1, MessageBoxButtons.OK, "Confirm", MessageBoxIcon.Exclamation)
             GoTo Exit_Sub
         End If
@@ -305,19 +305,19 @@ Exit_Sub:
             If copRowSt <= WbsRowSt Or copRowSt > WbsRowMax Then
                 GoTo Exit_Sub
             Else
-                tarSt = selectRange.Cells(selectRange.Count).Row
-                If tarSt > WbsRowMax Then
+                copRowEd = selectRange.Cells(selectRange.Count).Row
+                If copRowEd > WbsRowMax Then
                     GoTo Exit_Sub
                 End If
             End If
         End If
-        dfRow = tarSt - copRowSt + 1
+        dfRow = copRowEd - copRowSt + 1
         c = dfRow Mod StepNo
         If c <> 0 Then
-            tarSt = tarSt + StepNo - c
-            dfRow = tarSt - copRowSt + 1
+            copRowEd = copRowEd + StepNo - c
+            dfRow = copRowEd - copRowSt + 1
         End If
-        If copRowSt > tarSt Then
+        If copRowSt > copRowEd Then
             GoTo Exit_Sub
         End If
         srcSt = WbsGntEd
@@ -330,7 +330,7 @@ Exit_Sub:
         Call DeleteProgress()
         wsWbs = MyBook.Sheets(WbsSheet)
         With wsWbs
-            rngSor = .Range(.Cells(copRowSt, WbsTop), .Cells(tarSt, srcSt))
+            rngSor = .Range(.Cells(copRowSt, WbsTop), .Cells(copRowEd, srcSt))
             ' Rows are appended right after WbsRowMax; nothing is inserted, so no rows shift.
             rngTar = .Range(.Cells(WbsRowMax + 1, WbsTop), .Cells(WbsRowMax + dfRow, srcSt))
             Call CopyRangeTask(rngSor, rngTar)
