@@ -69,7 +69,7 @@ Friend Class ContextMenuForm
         Dim selectRange As Range
         Dim wsWbs As Worksheet
         Dim rngTar As Range, rngSor As Range
-        Dim tarSt As Integer, copRowSt As Integer, srcSt As Integer, srcLim As Integer
+        Dim tarSt As Integer, copRowSt As Integer, colEd As Integer, srcLim As Integer
         Dim dfRow As Integer
         Dim i As Integer
         Dim c As Integer
@@ -118,9 +118,9 @@ Friend Class ContextMenuForm
             End If
             ' Copies run to the last Gantt column, or at least to WbsGntSt when WbsGntEd lies
             ' before it.
-            srcSt = WbsGntEd
-            If srcSt < WbsGntSt Then
-                srcSt = WbsGntSt
+            colEd = WbsGntEd
+            If colEd < WbsGntSt Then
+                colEd = WbsGntSt
             End If
 
             Call StartSpeedup(0)
@@ -131,11 +131,11 @@ Friend Class ContextMenuForm
                 ' The block is built in a staging area below WbsRowMax and cleaned and re-locked
                 ' there before any row is inserted, so the source rows cannot shift while being
                 ' copied.
-                rngSor = .Range(.Cells(copRowSt, WbsTop), .Cells(srcLim, srcSt))
+                rngSor = .Range(.Cells(copRowSt, WbsTop), .Cells(srcLim, colEd))
                 dfRow = srcLim - copRowSt + 1
                 tarSt = WbsRowMax + 1
                 srcLim = WbsRowMax + dfRow
-                rngTar = .Range(.Cells(tarSt, WbsTop), .Cells(srcLim, srcSt))
+                rngTar = .Range(.Cells(tarSt, WbsTop), .Cells(srcLim, colEd))
                 Call CopyRangeTask(rngSor, rngTar)
                 ' With a copy, the columns between WbsNo and WbsMemCol keep their copied content;
                 ' a blank insert clears everything up to WbsPlnAct - 1.
@@ -145,9 +145,9 @@ Friend Class ContextMenuForm
                 Else
                     .Range(.Cells(tarSt, WbsTop), .Cells(srcLim, WbsPlnAct - 1)).ClearContents()
                 End If
-                .Range(.Cells(tarSt, WbsSt), .Cells(srcLim, srcSt)).ClearContents()
-                .Range(.Cells(tarSt, WbsNo), .Cells(srcLim, srcSt)).Interior.ColorIndex = XlColorIndex.xlColorIndexAutomatic
-                .Range(.Cells(tarSt, WbsNo), .Cells(srcLim, srcSt)).Interior.Pattern = XlPattern.xlPatternAutomatic
+                .Range(.Cells(tarSt, WbsSt), .Cells(srcLim, colEd)).ClearContents()
+                .Range(.Cells(tarSt, WbsNo), .Cells(srcLim, colEd)).Interior.ColorIndex = XlColorIndex.xlColorIndexAutomatic
+                .Range(.Cells(tarSt, WbsNo), .Cells(srcLim, colEd)).Interior.Pattern = XlPattern.xlPatternAutomatic
                 ' Locks follow a two-row block: the first row locks WbsPrg, the next leaves both
                 ' input cells open. This needs StepNo to be at least 2.
                 For c = tarSt To srcLim Step StepNo
@@ -161,8 +161,8 @@ Friend Class ContextMenuForm
                 tarSt = tarSt + dfRow
                 srcLim = srcLim + dfRow
                 .Range(.Rows(i), .Rows(i + dfRow - 1)).Insert()
-                rngSor = .Range(.Cells(tarSt, WbsTop), .Cells(srcLim, srcSt))
-                rngTar = .Range(.Cells(i, WbsTop), .Cells(i + dfRow - 1, srcSt))
+                rngSor = .Range(.Cells(tarSt, WbsTop), .Cells(srcLim, colEd))
+                rngTar = .Range(.Cells(i, WbsTop), .Cells(i + dfRow - 1, colEd))
                 Call CopyRangeTask(rngSor, rngTar)
                 rngTar.Dispose()
                 .Range(.Rows(tarSt), .Rows(srcLim)).Delete()
@@ -282,7 +282,7 @@ Exit_Sub:
         Dim wsWbs As Worksheet
         Dim rngTar As Range, rngSor As Range
         Dim copRowEd As Integer, copRowSt As Integer
-        Dim srcSt As Integer, dfRow As Integer
+        Dim colEd As Integer, dfRow As Integer
         Dim c As Integer
         Dim existsCpy As Boolean
 
@@ -320,19 +320,19 @@ Exit_Sub:
         If copRowSt > copRowEd Then
             GoTo Exit_Sub
         End If
-        srcSt = WbsGntEd
-        If srcSt < WbsGntSt Then
+        colEd = WbsGntEd
+        If colEd < WbsGntSt Then
             ' With no Gantt columns the copy stops one column before WbsGntSt.
-            srcSt = WbsGntSt - 1
+            colEd = WbsGntSt - 1
         End If
         Call StartSpeedup(0)
         Call UnProtectSheet(WbsSheet)
         Call DeleteProgress()
         wsWbs = MyBook.Sheets(WbsSheet)
         With wsWbs
-            rngSor = .Range(.Cells(copRowSt, WbsTop), .Cells(copRowEd, srcSt))
+            rngSor = .Range(.Cells(copRowSt, WbsTop), .Cells(copRowEd, colEd))
             ' Rows are appended right after WbsRowMax; nothing is inserted, so no rows shift.
-            rngTar = .Range(.Cells(WbsRowMax + 1, WbsTop), .Cells(WbsRowMax + dfRow, srcSt))
+            rngTar = .Range(.Cells(WbsRowMax + 1, WbsTop), .Cells(WbsRowMax + dfRow, colEd))
             Call CopyRangeTask(rngSor, rngTar)
             ' Update Rows Count
             rngSor = .UsedRange
@@ -375,7 +375,7 @@ Exit_Sub:
         Dim wsEvm As Worksheet
         Dim rngTar As Range, rngSor As Range
         Dim tarSt As Integer, tarEd As Integer
-        Dim srcSt As Integer, srcEd As Integer, dfRow As Integer
+        Dim colEd As Integer, srcEd As Integer, dfRow As Integer
         Dim dpRowSt As Integer, dpRowEd As Integer, deltRow As Integer
         Dim c As Integer
         Dim i As Integer
@@ -407,9 +407,9 @@ Exit_Sub:
         If tarSt > tarEd Then
             GoTo Exit_Sub
         End If
-        srcSt = WbsGntEd
-        If srcSt < WbsGntSt Then
-            srcSt = WbsGntSt
+        colEd = WbsGntEd
+        If colEd < WbsGntSt Then
+            colEd = WbsGntSt
         End If
         deltRow = WbsRowEd - tarSt + 1
         If deltRow < 0 Then
@@ -435,8 +435,8 @@ Exit_Sub:
                     Exit For
                 ElseIf i <= WbsRowSt + StepNo Then
                     .Range(.Cells(i, WbsTop), .Cells(srcEd, WbsPlnAct - 1)).ClearContents()
-                    .Range(.Cells(i, WbsPlnAct + 1), .Cells(srcEd, srcSt)).ClearContents()
-                    .Range(.Cells(i, WbsSeq), .Cells(srcEd, srcSt)).Interior.ColorIndex = XlColorIndex.xlColorIndexAutomatic
+                    .Range(.Cells(i, WbsPlnAct + 1), .Cells(srcEd, colEd)).ClearContents()
+                    .Range(.Cells(i, WbsSeq), .Cells(srcEd, colEd)).Interior.ColorIndex = XlColorIndex.xlColorIndexAutomatic
                     If i = WbsRowSt Then
                         .Range(.Cells(i, WbsTask), .Cells(srcEd, WbsTask)).IndentLevel = 0
                     Else
@@ -468,10 +468,10 @@ Exit_Sub:
                 ' removed.
                 srcEd = WbsRowMax - dpRowEd
                 If srcEd > 0 Then
-                    rngSor = .Range(.Cells(dpRowEd + 1, WbsTop), .Cells(WbsRowMax, srcSt))
-                    rngTar = .Range(.Cells(WbsRowMax + 1, WbsTop), .Cells(WbsRowMax + srcEd, srcSt))
+                    rngSor = .Range(.Cells(dpRowEd + 1, WbsTop), .Cells(WbsRowMax, colEd))
+                    rngTar = .Range(.Cells(WbsRowMax + 1, WbsTop), .Cells(WbsRowMax + srcEd, colEd))
                     Call CopyRangeTask(rngSor, rngTar)
-                    rngSor = .Range(.Cells(dpRowSt, WbsTop), .Cells(dpRowSt + srcEd, srcSt))
+                    rngSor = .Range(.Cells(dpRowSt, WbsTop), .Cells(dpRowSt + srcEd, colEd))
                     Call CopyRangeTask(rngTar, rngSor)
                     rngTar.Dispose()
                 End If
