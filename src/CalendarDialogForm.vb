@@ -462,14 +462,14 @@ Friend Class CalendarDialogForm
         Dim inteDayList As Integer
         Dim inteNowPos As Integer
         Dim inteCountAll As Integer
-        Dim yearmin As Integer
+        Dim yearcur As Integer
         Dim yearmax As Integer
 
-        yearmin = g_FormDate1.Year
+        yearcur = g_FormDate1.Year
         yearmax = Date.Today.Year + g_cnsYearToAdd
         ' Allowed years run from g_cnsYearFrom to three years past today's year. Combos, arrows,
         ' paging and F11/F12 all pass through this check.
-        If yearmin < g_cnsYearFrom Or yearmin > yearmax Then '変更 2021/04/09
+        If yearcur < g_cnsYearFrom Or yearcur > yearmax Then '変更 2021/04/09
             MessageOut(My.Resources.MsgCalendarForm_1, MessageBoxButtons.OK, Me.Text, MessageBoxIcon.Exclamation)
             ' An out-of-range date falls back to the date of the selected cell, so the view stays
             ' on the previously chosen day; before the first view it falls back to today.
