@@ -136,7 +136,7 @@ Friend Class ResPlanForm
             e As System.EventArgs) Handles CmdBtnOK.Click
 
         Dim MySheet As NetOffice.ExcelApi.Worksheet
-        Dim LastRow As Integer
+        Dim maxMem As Integer
         Dim myCol As Integer
         Dim myRow As Integer
         Dim totalMem As Integer
@@ -145,7 +145,6 @@ Friend Class ResPlanForm
         Dim MemEd As Date
         Dim Tempd As Date
         Dim oldWl As Double
-        Dim rslt As Double
         Dim totalWl As Double
         Dim myVarst As Boolean
         Dim myVaried As Boolean
@@ -176,8 +175,7 @@ Friend Class ResPlanForm
                     If Tempd < MemSt Then MemSt = Tempd
                     Tempd = SharedWbsFormHandler.MembEd(myRow - 1)
                     If Tempd > MemEd Then MemEd = Tempd
-                    rslt = SharedWbsFormHandler.MembWl(myRow - 1)
-                    totalWl = totalWl + rslt
+                    totalWl = totalWl + SharedWbsFormHandler.MembWl(myRow - 1)
                 Next
 
             End If
@@ -264,16 +262,16 @@ Friend Class ResPlanForm
         ' zero or one member never trims.
         If SharedWbsFormHandler.MembNo > 1 And SharedWbsFormHandler.MembNo < totalMem Then
 
-            LastRow = SharedWbsFormHandler.MembNo
+            maxMem = SharedWbsFormHandler.MembNo
 
             ' Finds the largest member count used by any task. For example, with totalMem 5, this
             ' task 2 and another task 3, two blocks are deleted.
             For myRow = SharedCommonClass.WbsRowSt To SharedCommonClass.WbsRowEd Step SharedCommonClass.StepNo
                 myCol = CType(MySheet.Cells(myRow, SharedCommonClass.WbsMemCol).Value, Integer)
-                If myCol > LastRow Then LastRow = myCol
+                If myCol > maxMem Then maxMem = myCol
             Next
 
-            If LastRow < totalMem Then SharedCommonClass.DeleteMembers(totalMem - LastRow)
+            If maxMem < totalMem Then SharedCommonClass.DeleteMembers(totalMem - maxMem)
 
         End If
 
@@ -381,7 +379,7 @@ Friend Class ResPlanForm
         With FormResAdd
             '-- Put Formが表示される位置を指定する --
             .StartPosition = FormStartPosition.Manual
-            .Left = CInt(Me.Left + 100)
+            .Left = Me.Left + 100
             .Top = Me.Top
             .ShowDialog()
         End With
@@ -418,7 +416,7 @@ Friend Class ResPlanForm
                 With FormResEdit
                     '-- Put Formが表示される位置を指定する --
                     .StartPosition = FormStartPosition.Manual
-                    .Left = CInt(Me.Left + 10)
+                    .Left = Me.Left + 10
                     .Top = Me.Top
                     .ShowDialog()
                 End With
