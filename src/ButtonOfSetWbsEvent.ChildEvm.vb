@@ -4,7 +4,6 @@ Partial Friend Class ButtonOfSetWbsEvent
 
     Private Sub CalcChild()
 
-        Dim wRowYl As Integer
         Dim evmRow, evmColV, newColV, closedFlag As Integer
         Dim Row1, Col1, Col2, rc As Integer
         Dim maxStep, newStep As Integer
@@ -269,8 +268,7 @@ CalcChild1:
             ' the first block's rows, and then their ID and weekly columns are cleared.
             If wbsRow <> WbsRowEd - StepNo + 1 Then
                 For Row1 = evmRow + 3 To evmRow + 5
-                    wRowYl = Sheet1Col
-                    For Col1 = 1 To wRowYl
+                    For Col1 = 1 To Sheet1Col
                         Sheet1Cells(Row1, Col1) = Sheet1Cells(EvmRowSt + Row1 - evmRow - 3, Col1)
                     Next
                 Next
@@ -383,7 +381,6 @@ CalcChild1:
                     ReDim pvArray2(nweek - 1)
                     For Row1 = 1 To nweek2
                         If Row1 = 1 Then
-                            diffSt1 = diffSt1
                             diffEd1 = ReportWeek1 - 1 + 7 * (wstep2 - 1)
                         Else
                             diffEd1 = diffEd1 + 7
