@@ -4,7 +4,7 @@ Partial Friend Class ButtonOfSetWbsEvent
 
     Private Sub CalcChild()
 
-        Dim evmRow, evmColV, newColV, closedFlag As Integer
+        Dim evmRow, evmColV, newColV, closedWeek As Integer
         Dim Row1, Col1, Col2, rc As Integer
         Dim maxStep, newStep As Integer
 
@@ -24,7 +24,7 @@ Partial Friend Class ButtonOfSetWbsEvent
         Dim weekSt, nweek, diffSd As Integer
         Dim jh_found As Integer
 
-        Dim weekWl, taskWl As Double
+        Dim taskWl As Double
 
 
         ' This is the step count for the progress bar. For example, rows 10 to 39 with StepNo 2
@@ -102,10 +102,10 @@ Partial Friend Class ButtonOfSetWbsEvent
                             End If
                         Next
                         SheetWCells(wbsRow + 1, WbsWl) = valPvacev
-                        weekWl = SheetWCells(wbsRow, WbsWl)
+                        taskWl = SheetWCells(wbsRow, WbsWl)
                         ' A zero planned load leaves progress blank instead of dividing by zero.
-                        If weekWl <> 0 Then
-                            SheetWCells(wbsRow + 1, WbsPrg) = valPvavc / weekWl
+                        If taskWl <> 0 Then
+                            SheetWCells(wbsRow + 1, WbsPrg) = valPvavc / taskWl
                         Else
                             SheetWCells(wbsRow + 1, WbsPrg) = Nothing
                         End If
@@ -154,9 +154,9 @@ Partial Friend Class ButtonOfSetWbsEvent
                     ' the cost-week cell and replaces it with the value at the cost date.
                     Call CalcEvmBase(0, wbsRow, evmRow, evmColV, diffBs, diffPc, valPvacev)
                     Sheet1Cells(evmRow, newColV) = valPvacev
-                    weekWl = SheetWCells(wbsRow, WbsWl)
-                    If weekWl <> 0 Then
-                        SheetWCells(wbsRow, WbsPrg) = valPvacev / weekWl
+                    taskWl = SheetWCells(wbsRow, WbsWl)
+                    If taskWl <> 0 Then
+                        SheetWCells(wbsRow, WbsPrg) = valPvacev / taskWl
                     Else
                         SheetWCells(wbsRow, WbsPrg) = Nothing
                     End If
@@ -177,7 +177,7 @@ Partial Friend Class ButtonOfSetWbsEvent
                 diffSt = DateDiff("d", CalFirstDate, taskSt)
                 If diffSt < 0 Then GoTo CalcChild1
                 ' This stays at the cost week unless an actual end before the cost date moves it.
-                closedFlag = evmColV
+                closedWeek = evmColV
                 If PreFlag = 0 Then
                     valPvacev = SheetWCells(wbsRow + 1, WbsWl)
                     If taskSt > CostCnfDate Then GoTo CalcChild1
@@ -200,7 +200,7 @@ Partial Friend Class ButtonOfSetWbsEvent
                     Call GetEvmIntp(wbsRow, evmRow, evmColV)
                     If IsDate(SheetWCells(wbsRow + 1, WbsEd)) Then
                         If taskEd < CostCnfDate Then
-                            Call GetTaskWeek(diffEd, diffEd, closedFlag, nweek, rc)
+                            Call GetTaskWeek(diffEd, diffEd, closedWeek, nweek, rc)
                         End If
                     End If
 
@@ -235,9 +235,9 @@ Partial Friend Class ButtonOfSetWbsEvent
                     If taskEd > CalFinishDate Then taskEd = CalFinishDate
                     diffEd = DateDiff("d", CalFirstDate, taskEd)
                     If taskEd < CostCnfDate Then
-                        Call GetTaskWeek(diffEd, diffEd, closedFlag, nweek, rc)
+                        Call GetTaskWeek(diffEd, diffEd, closedWeek, nweek, rc)
                         ' If the task finished in an earlier week, the copied values stand.
-                        If closedFlag < evmColV Then GoTo CalcChild1
+                        If closedWeek < evmColV Then GoTo CalcChild1
                         SheetWCells(wbsRow + 1, WbsPrg) = 1.0
                         ' newColV still holds the cost-week column set before the status checks.
                         Sheet1Cells(evmRow + 2, newColV) = SheetWCells(wbsRow, WbsWl)
@@ -259,7 +259,7 @@ Partial Friend Class ButtonOfSetWbsEvent
                     End If
                 End If
 CalcChild1:
-                If PreFlag = 1 And closedFlag < ReportWeeks Then
+                If PreFlag = 1 And closedWeek < ReportWeeks Then
 
                 End If
 
@@ -317,7 +317,7 @@ CalcChild1:
         ' member's load is spread over that member's dates, and the results are summed.
         memNum = SheetWCells(rowNo, WbsMemCol)
         Dim memCol, Row1, Col1, diffSt1, diffEd1, Row2 As Integer
-        Dim holidayNum As Integer
+        Dim workDayNum As Integer
         Dim diffEdw As Integer
         Dim diffStep As Double
         Dim memSt, memEd As Date
@@ -335,7 +335,7 @@ CalcChild1:
                 If Row1 = nweek Then
                     diffEd1 = diffEd
                 End If
-                holidayNum = 0
+                workDayNum = 0
                 ' diffSt1 stays at the task start for every week, so each entry counts working
                 ' days from the start through that week's end. The values are cumulative, not per
                 ' week.
@@ -343,9 +343,9 @@ CalcChild1:
 
                     ' A CalHolidayArray value of 0 marks a working day, and the index is the day
                     ' offset from CalFirstDate.
-                    If CalHolidayArray(Col1) = 0 Then holidayNum = holidayNum + 1
+                    If CalHolidayArray(Col1) = 0 Then workDayNum = workDayNum + 1
                 Next
-                pvArray(Row1 - 1) = holidayNum
+                pvArray(Row1 - 1) = workDayNum
             Next
 
             ' Example: a load of 10 over 5 working days gives 2 per day. A first week holding 2 of
@@ -388,14 +388,14 @@ CalcChild1:
                         If Row1 = nweek2 Then
                             diffEd1 = diffEdw
                         End If
-                        holidayNum = 0
+                        workDayNum = 0
                         For Col1 = diffSt1 To diffEd1
 
-                            If CalHolidayArray(Col1) = 0 Then holidayNum = holidayNum + 1
+                            If CalHolidayArray(Col1) = 0 Then workDayNum = workDayNum + 1
                         Next
                         ' The offset wstep2 - weekSt places the member's weeks at the matching
                         ' task weeks. Weeks before the member starts stay 0.
-                        pvArray2(wstep2 - weekSt + Row1 - 1) = holidayNum
+                        pvArray2(wstep2 - weekSt + Row1 - 1) = workDayNum
 
                     Next
 
@@ -437,9 +437,9 @@ ContinueNo:
         Dim evmWl0 As Double
         Dim rateA As Double
 
-        Dim wbsRow As Integer
-        wbsRow = 0
-        If iop > 0 Then wbsRow = 1
+        Dim rowOffset As Integer
+        rowOffset = 0
+        If iop > 0 Then rowOffset = 1
         newColV = EvmColSt + baseWeek - 1
         ' iop picks the row of the three-row block: 0 is planned, and 1 and 2 are the rows below.
         ' Rows 1 and 2 take their start date from the WBS row below the task.
@@ -447,13 +447,13 @@ ContinueNo:
 
         If baseWeek = 1 Then
             evmWl0 = 0
-            targetDate = CDate(SheetWCells(wbs_row + wbsRow, WbsSt))
+            targetDate = CDate(SheetWCells(wbs_row + rowOffset, WbsSt))
         Else
             ' A blank previous week means the values begin inside this week, so interpolation
             ' starts from 0 at the start date instead of at the week start.
             If CStr(Sheet1Cells(evm_row + iop, newColV - 1)) = "" Then
                 evmWl0 = 0
-                targetDate = CDate(SheetWCells(wbs_row + wbsRow, WbsSt))
+                targetDate = CDate(SheetWCells(wbs_row + rowOffset, WbsSt))
             Else
                 evmWl0 = Sheet1Cells(evm_row + iop, newColV - 1)
                 targetDate = CDate(Sheet1Cells(EvmRowSt - 3, newColV))
