@@ -29,7 +29,7 @@ Partial Friend Class ButtonOfSetWbsEvent
 
         ' This is the step count for the progress bar. For example, rows 10 to 39 with StepNo 2
         ' give 15.
-        maxStep = CInt(CDbl(WbsRowEd - WbsRowSt + 1) / StepNo)
+        maxStep = CInt((WbsRowEd - WbsRowSt + 1) / StepNo)
 
         Call UnProtectSheet(EvmSheet1)
         sheetEvm1 = MyBook.Sheets(EvmSheet1)
