@@ -356,7 +356,7 @@ NextBlock1:
         ReDim iTemp(0)
         ReDim iTSeq(0)
 
-        iTemp(0) = (rowNo - WbsRowSt) / 2 + 1
+        iTemp(0) = (rowNo - WbsRowSt) / StepNo + 1
 
         Dim j1, j2 As Integer
         Dim ps1 As Integer
@@ -371,7 +371,7 @@ NextBlock1:
                         Else
                             ReDim Preserve iTSeq(ic)
                         End If
-                        iTSeq(ic) = (j2 - WbsRowSt) / 2 + 1
+                        iTSeq(ic) = (j2 - WbsRowSt) / StepNo + 1
                         ic = ic + 1
                     End If
                 Next j2
