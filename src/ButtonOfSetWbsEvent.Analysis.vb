@@ -6,7 +6,7 @@ Imports NetOffice.ExcelApi
 Partial Friend Class ButtonOfSetWbsEvent
 
     ''' <summary>
-    ''' WBS sheet values: a task's plan row sits at WbsSeq, with its actual end date and workload
+    ''' WBS sheet values: a task's plan row sits at WbsRow, with its actual end date and workload
     ''' one row below.
     ''' </summary>
     Private SheetWCells As Object(,)
@@ -21,7 +21,7 @@ Partial Friend Class ButtonOfSetWbsEvent
     ''' </summary>
     Friend Sub EvmAnalysis()
 
-        Dim WbsSeq As Integer
+        Dim WbsRow As Integer
         Dim myTaskNum As Integer
         Dim myWeekNum As Integer
         Dim ColorBLACK As Integer = RGB(0, 0, 0)
@@ -29,12 +29,12 @@ Partial Friend Class ButtonOfSetWbsEvent
         Dim ColorYELLOW As Integer = RGB(255, 255, 0)
         Dim TaskNum As Integer
         Dim TaskFlag As Integer
-        Dim myFlag As Integer
+        Dim myCnfDay As Integer
         Dim myDateSt As Date
         Dim myDateEd As Date
         Dim myWeekSt As Integer
         Dim myWeekEd As Integer
-        Dim TaskBaseWeek As Integer
+        Dim TaskEvmRow As Integer
         Dim TaskEd As Integer
         Dim TaskWeekNow As Integer
         Dim TaskWeekSt As Integer
@@ -55,8 +55,8 @@ Partial Friend Class ButtonOfSetWbsEvent
         ' WBS rows come in groups of StepNo, one task per group. For example, rows 10 to 21 with
         ' StepNo 2 give 6 tasks.
         TaskNum = CInt((SharedCommonClass.WbsRowEd - SharedCommonClass.WbsRowSt + 1) / SharedCommonClass.StepNo)
-        myFlag = CInt(DateDiff("d", SharedCommonClass.CalFirstDate, SharedCommonClass.CostCnfDate))
-        Call GetTaskWeek(myFlag, myFlag, myWeekNum, TaskWeekNow, myTaskNum)
+        myCnfDay = CInt(DateDiff("d", SharedCommonClass.CalFirstDate, SharedCommonClass.CostCnfDate))
+        Call GetTaskWeek(myCnfDay, myCnfDay, myWeekNum, TaskWeekNow, myTaskNum)
         ' This is the Sheet1Cells column for the week that holds the cost confirmation date.
         StCol = SharedCommonClass.EvmColSt + myWeekNum - 1
 
@@ -89,11 +89,11 @@ Partial Friend Class ButtonOfSetWbsEvent
             ' must be at least 32 for the array to hold them.
             AnlArraySheetW = CType(.Range(.Cells(1, 1), .Cells(SharedCommonClass.AnlRowSt + TaskNum - 1, maxCol)).Value, Object(,))
 
-            myFlag = CInt(DateDiff("d", SharedCommonClass.CalFirstDate, SharedCommonClass.CostCnfDate))
-            Call GetTaskWeek(myFlag, myFlag, myWeekNum, TaskWeekNow, myTaskNum)
+            myCnfDay = CInt(DateDiff("d", SharedCommonClass.CalFirstDate, SharedCommonClass.CostCnfDate))
+            Call GetTaskWeek(myCnfDay, myCnfDay, myWeekNum, TaskWeekNow, myTaskNum)
 
             TaskPro = 0
-            For WbsSeq = SharedCommonClass.WbsRowSt To SharedCommonClass.WbsRowEd Step SharedCommonClass.StepNo
+            For WbsRow = SharedCommonClass.WbsRowSt To SharedCommonClass.WbsRowEd Step SharedCommonClass.StepNo
                 ' 0 means in progress, 1 finished, 2 no actual work, and -1 past the planned end
                 ' but not done.
                 TaskFlag = 0
@@ -101,25 +101,25 @@ Partial Friend Class ButtonOfSetWbsEvent
                 RN = SharedCommonClass.AnlRowSt + TaskPro - 1
                 ' Sheet1Cells keeps three consecutive rows per task starting at EvmRowSt, which
                 ' are read into columns 9, 10 and 11. For example, task 3 starts at EvmRowSt + 6.
-                TaskBaseWeek = SharedCommonClass.EvmRowSt + 3 * TaskPro - 3
+                TaskEvmRow = SharedCommonClass.EvmRowSt + 3 * TaskPro - 3
                 ProgressPercent = SharedCommonClass.CalcProgress(TaskPro, TaskNum)
                 ' The progress bar has MaxBox characters, and ProgressPercent of them are black.
                 SharedCommonClass.MyApp.StatusBar = My.Resources.TextAnalysisHandler_1 & _
                             StrDup(ProgressPercent, SharedCommonClass.CharRectBlack) & _
                             StrDup(SharedCommonClass.MaxBox - ProgressPercent, SharedCommonClass.CharRectWhite)
 
-                AnlArraySheetW(RN, 2) = SheetWCells(WbsSeq, SharedCommonClass.WbsSeq)
-                AnlArraySheetW(RN, 3) = SheetWCells(WbsSeq, SharedCommonClass.WbsNo)
-                AnlArraySheetW(RN, 4) = SheetWCells(WbsSeq, SharedCommonClass.WbsTask)
-                AnlArraySheetW(RN, 5) = SheetWCells(WbsSeq, SharedCommonClass.WbsSt)
-                AnlArraySheetW(RN, 6) = SheetWCells(WbsSeq, SharedCommonClass.WbsEd)
+                AnlArraySheetW(RN, 2) = SheetWCells(WbsRow, SharedCommonClass.WbsSeq)
+                AnlArraySheetW(RN, 3) = SheetWCells(WbsRow, SharedCommonClass.WbsNo)
+                AnlArraySheetW(RN, 4) = SheetWCells(WbsRow, SharedCommonClass.WbsTask)
+                AnlArraySheetW(RN, 5) = SheetWCells(WbsRow, SharedCommonClass.WbsSt)
+                AnlArraySheetW(RN, 6) = SheetWCells(WbsRow, SharedCommonClass.WbsEd)
                 If IsDate(AnlArraySheetW(RN, 5)) And _
                    IsDate(AnlArraySheetW(RN, 6)) Then
 
                     myDateSt = CDate(AnlArraySheetW(RN, 5))
                     myDateEd = CDate(AnlArraySheetW(RN, 6))
 
-                    ' Both are day offsets from CalFirstDate, the same unit as myFlag, so every
+                    ' Both are day offsets from CalFirstDate, the same unit as myCnfDay, so every
                     ' comparison below is by day.
                     myWeekSt = CInt(DateDiff("d", SharedCommonClass.CalFirstDate, myDateSt))
                     myWeekEd = CInt(DateDiff("d", SharedCommonClass.CalFirstDate, myDateEd))
@@ -128,18 +128,18 @@ Partial Friend Class ButtonOfSetWbsEvent
 
                     AnlArraySheetW(RN, 7) = TaskWeekEd
 
-                    AnlArraySheetW(RN, 8) = SheetWCells(WbsSeq, SharedCommonClass.WbsWl)
+                    AnlArraySheetW(RN, 8) = SheetWCells(WbsRow, SharedCommonClass.WbsWl)
 
                     ' The row after each plan row holds the actual end date and workload. An
                     ' actual end on or before the cost date marks the task finished. Column 11
                     ' then becomes the full workload, and the TaskFlag = 1 branch skips the
                     ' forecasts.
-                    If IsDate(SheetWCells(WbsSeq + 1, SharedCommonClass.WbsEd)) Then
-                        TaskEd = CInt(DateDiff("d", SharedCommonClass.CalFirstDate, CDate(SheetWCells(WbsSeq + 1, SharedCommonClass.WbsEd))))
-                        If TaskEd <= myFlag Then
+                    If IsDate(SheetWCells(WbsRow + 1, SharedCommonClass.WbsEd)) Then
+                        TaskEd = CInt(DateDiff("d", SharedCommonClass.CalFirstDate, CDate(SheetWCells(WbsRow + 1, SharedCommonClass.WbsEd))))
+                        If TaskEd <= myCnfDay Then
                             TaskFlag = 1
                             AnlArraySheetW(RN, 9) = AnlArraySheetW(RN, 8)
-                            AnlArraySheetW(RN, 10) = SheetWCells(WbsSeq + 1, SharedCommonClass.WbsWl)
+                            AnlArraySheetW(RN, 10) = SheetWCells(WbsRow + 1, SharedCommonClass.WbsWl)
                             If CDbl(AnlArraySheetW(RN, 10)) = 0 Then
                                 TaskFlag = 2
                             End If
@@ -150,13 +150,13 @@ Partial Friend Class ButtonOfSetWbsEvent
                     ' The planned end has already passed. If column 9 is zero, the full workload
                     ' from column 8 stands in for it. Column 11 equal to column 9 within 0.001
                     ' counts as done; otherwise the task is marked late (-1).
-                    If myWeekEd <= myFlag Then
-                        AnlArraySheetW(RN, 9) = Sheet1Cells(TaskBaseWeek, StCol)
+                    If myWeekEd <= myCnfDay Then
+                        AnlArraySheetW(RN, 9) = Sheet1Cells(TaskEvmRow, StCol)
                         If CDbl(AnlArraySheetW(RN, 9)) = 0 Then
                             AnlArraySheetW(RN, 9) = AnlArraySheetW(RN, 8)
                         End If
-                        AnlArraySheetW(RN, 10) = Sheet1Cells(TaskBaseWeek + 1, StCol)
-                        AnlArraySheetW(RN, 11) = Sheet1Cells(TaskBaseWeek + 2, StCol)
+                        AnlArraySheetW(RN, 10) = Sheet1Cells(TaskEvmRow + 1, StCol)
+                        AnlArraySheetW(RN, 11) = Sheet1Cells(TaskEvmRow + 2, StCol)
                         If CDbl(AnlArraySheetW(RN, 10)) = 0 Then
                             TaskFlag = 2
                         Else
@@ -169,13 +169,13 @@ Partial Friend Class ButtonOfSetWbsEvent
                                 TaskFlag = -1
                             End If
                         End If
-                    ElseIf myWeekSt <= myFlag Then
-                        AnlArraySheetW(RN, 9) = Sheet1Cells(TaskBaseWeek, StCol)
-                        AnlArraySheetW(RN, 10) = Sheet1Cells(TaskBaseWeek + 1, StCol)
+                    ElseIf myWeekSt <= myCnfDay Then
+                        AnlArraySheetW(RN, 9) = Sheet1Cells(TaskEvmRow, StCol)
+                        AnlArraySheetW(RN, 10) = Sheet1Cells(TaskEvmRow + 1, StCol)
                         If CDbl(AnlArraySheetW(RN, 10)) = 0 Then
                             TaskFlag = 2
                         End If
-                        AnlArraySheetW(RN, 11) = Sheet1Cells(TaskBaseWeek + 2, StCol)
+                        AnlArraySheetW(RN, 11) = Sheet1Cells(TaskEvmRow + 2, StCol)
                     Else
                         Continue For
                     End If
@@ -357,7 +357,7 @@ NextProc1:
                         End If
                     End If
                 End If
-            Next WbsSeq
+            Next WbsRow
 
             ' Setting False hands the status bar back to Excel.
             SharedCommonClass.MyApp.StatusBar = False
