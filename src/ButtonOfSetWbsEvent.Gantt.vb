@@ -21,7 +21,7 @@ Partial Class ButtonOfSetWbsEvent
     Private Sub DrawGanttChart()
         SharedCommonClass.UnProtectSheet(SharedCommonClass.WbsSheet)
         Dim BasSheet As Worksheet = MyBook.Sheets(SharedCommonClass.BaseSheet)
-        Dim WbsSheet As Worksheet = MyBook.Sheets(SharedCommonClass.WbsSheet)
+        Dim WbsSheetW As Worksheet = MyBook.Sheets(SharedCommonClass.WbsSheet)
         'ガントチャート休日の書式関連
         HolidayColor = BasSheet.Range(SharedCommonClass.RngNmColorBarH).Interior.Color
         ResetComboBox(SharedCommonClass.ComboBoxWbs)
@@ -32,7 +32,7 @@ Partial Class ButtonOfSetWbsEvent
         Dim TaskAll As Integer = CInt((WbsRowEd - WbsRowSt + 1) / StepNo)
         Dim ProgCt As Integer
         For wRow = WbsRowSt To WbsRowEd Step StepNo
-            With WbsSheet
+            With WbsSheetW
                 ' Each task takes StepNo rows, so this clears the whole block of its rows
                 ' across the Gantt columns before redrawing.
                 With .Range(.Cells(wRow, WbsGntSt), .Cells(wRow + StepNo - 1, WbsGntEd))
@@ -59,13 +59,13 @@ Partial Class ButtonOfSetWbsEvent
             ' Holiday shading starts two rows above the first task row and runs after every
             ' task is drawn, so it is the last thing written to holiday columns, bar cells
             ' included.
-            With WbsSheet.Range(WbsSheet.Cells(WbsRowSt - 2, colNo), WbsSheet.Cells(WbsRowEd, colNo)).Interior
+            With WbsSheetW.Range(WbsSheetW.Cells(WbsRowSt - 2, colNo), WbsSheetW.Cells(WbsRowEd, colNo)).Interior
                 .Color = HolidayColor
                 .Pattern = XlPattern.xlPatternAutomatic
             End With
         Next colNo
 
-        WbsSheet.Dispose()
+        WbsSheetW.Dispose()
         BasSheet.Dispose()
         SharedCommonClass.ProtectSheet(SharedCommonClass.WbsSheet)
     End Sub
@@ -79,7 +79,7 @@ Partial Class ButtonOfSetWbsEvent
         Dim ColorCode(1) As Integer
         Dim ColorPatt(1) As Integer
         Dim BasSheet As Worksheet = MyBook.Sheets(SharedCommonClass.BaseSheet)
-        Dim WbsSheet As Worksheet = MyBook.Sheets(SharedCommonClass.WbsSheet)
+        Dim WbsSheetW As Worksheet = MyBook.Sheets(SharedCommonClass.WbsSheet)
 
         ColorCode(0) = BasSheet.Range(SharedCommonClass.RngNmColorBarP).Interior.Color '計画(塗りつぶし色はパターンから指定) 
         ColorCode(1) = BasSheet.Range(SharedCommonClass.RngNmColorBarA).Interior.Color '実績
@@ -87,7 +87,7 @@ Partial Class ButtonOfSetWbsEvent
         ColorPatt(0) = ColorCode(0)
         ColorPatt(1) = ColorCode(1)
 
-        With WbsSheet
+        With WbsSheetW
             For i As Integer = 0 To 1
                 If Not IsDate(SheetWCells(rowNo + i, WbsSt)) Then Continue For
                 Dim SDay As Date = CDate(SheetWCells(rowNo + i, WbsSt))
@@ -155,7 +155,7 @@ Partial Class ButtonOfSetWbsEvent
             Next
         End With
         BasSheet.Dispose()
-        WbsSheet.Dispose()
+        WbsSheetW.Dispose()
     End Sub
 
 End Class
