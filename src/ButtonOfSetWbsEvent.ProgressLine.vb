@@ -8,11 +8,11 @@ Partial Friend Class ButtonOfSetWbsEvent
     Private Sub DrawProgressLine()
         Dim j, w As Integer
         Dim ed As Integer
-        Dim curWeek, curWeekNo, ganttCol As Integer
+        Dim curDay, curWeekNo, ganttCol As Integer
         Dim loopCnt, strIndex, prgss As Integer
         Dim sw, sd As Integer
         Dim day As Double
-        Dim lenWeek, lenDay, offsetX, weekStep As Double
+        Dim colWidth, rowHeight, offsetX, weekStep As Double
         Dim pxStart, pyStart, pxEnd, pyEnd As Double
         Dim px, py, pw, ph As Double
         Dim valCmp, cmpSt, delayWidth As Double
@@ -30,8 +30,8 @@ Partial Friend Class ButtonOfSetWbsEvent
         'シートプロテクトを解除
         Call SharedCommonClass.UnProtectSheet(SharedCommonClass.WbsSheet)
 
-        Dim owsSheet1 As Worksheet = SharedCommonClass.MyBook.Sheets(SharedCommonClass.WbsSheet)
-        With owsSheet1
+        Dim WbsSheetW As Worksheet = SharedCommonClass.MyBook.Sheets(SharedCommonClass.WbsSheet)
+        With WbsSheetW
             ' Old shapes are removed before the date check, so the previous line disappears even
             ' when no new one is drawn.
             Call SharedCommonClass.DeleteProgress()
@@ -45,19 +45,19 @@ Partial Friend Class ButtonOfSetWbsEvent
 
 
                 Dim groupArray(maxLines) As Object
-                lenWeek = .Cells(SharedCommonClass.WbsRowSt, SharedCommonClass.WbsGntSt).Width
-                lenDay = .Cells(SharedCommonClass.WbsRowSt, SharedCommonClass.WbsGntSt).Height
+                colWidth = .Cells(SharedCommonClass.WbsRowSt, SharedCommonClass.WbsGntSt).Width
+                rowHeight = .Cells(SharedCommonClass.WbsRowSt, SharedCommonClass.WbsGntSt).Height
 
                 ' Holds a day offset from the calendar start. It is used directly as the Gantt
                 ' column offset, so one column is one day.
-                curWeek = CType(DateDiff("d", SharedCommonClass.CalFirstDate, SharedCommonClass.CostCnfDate), Integer)
-                Call GetTaskWeek(curWeek, curWeek, curWeekNo, validDay, isst)
+                curDay = CType(DateDiff("d", SharedCommonClass.CalFirstDate, SharedCommonClass.CostCnfDate), Integer)
+                Call GetTaskWeek(curDay, curDay, curWeekNo, validDay, isst)
 
-                ganttCol = curWeek
+                ganttCol = curDay
                 weekStep = 1
                 ' Adding one column width puts every point on the right edge of the
                 ' confirmation-date column.
-                offsetX = lenWeek
+                offsetX = colWidth
 
                 pxStart = CType(.Cells(SharedCommonClass.WbsRowSt, SharedCommonClass.WbsGntSt + ganttCol).Left, Double) + offsetX
                 pyStart = CType(.Cells(SharedCommonClass.WbsRowSt, SharedCommonClass.WbsGntSt + ganttCol).Top, Double)
@@ -136,7 +136,7 @@ Partial Friend Class ButtonOfSetWbsEvent
                             If cmpSt = 0 Then
                                 pvStTime = (CType(SheetWCells(j, SharedCommonClass.WbsSt), Date))
                                 weekOfSt = CType(DateDiff("d", SharedCommonClass.CalFirstDate, pvStTime), Integer)
-                                Call GetTaskWeek(weekOfSt, curWeek, pvSt, validDay, w)
+                                Call GetTaskWeek(weekOfSt, curDay, pvSt, validDay, w)
                                 delayWidth = w
                                 If delayWidth < 0 Then delayWidth = 0
                             Else
@@ -148,7 +148,7 @@ Partial Friend Class ButtonOfSetWbsEvent
                                 If pvEdTime > SharedCommonClass.CostCnfDate Then pvEdTime = SharedCommonClass.CostCnfDate
                                 weekOfEd = CType(DateDiff("d", SharedCommonClass.CalFirstDate, pvEdTime), Integer)
                                 Call GetTaskWeek(weekOfEd, weekOfEd, pvSt, validDay, sd)
-                                Call GetTaskWeek(weekOfEd, curWeek, pvSt, validDay, w)
+                                Call GetTaskWeek(weekOfEd, curDay, pvSt, validDay, w)
                                 delayWidth = w - sd
                                 If delayWidth < 0 Then delayWidth = 0
 
@@ -182,16 +182,16 @@ Partial Friend Class ButtonOfSetWbsEvent
                             ' with no holidays still gives day 2.
                             If delayWidth - sd >= 0 Then sd = sd + 1
                             w = 0
-                            For ed = curWeek To 0 Step -1
+                            For ed = curDay To 0 Step -1
                                 If SharedCommonClass.CalHolidayArray(ed) = 0 Then w = w + 1
                                 If w >= sd Then Exit For
                             Next
                             ' Converts the working-day delay into calendar columns. With
                             ' delayWidth 2.5 and sd 3 the loop stops at the third working day
-                            ' counting back from curWeek. With no holidays ed is curWeek-2 and day
-                            ' is 2.5. With two holidays in between, ed is curWeek-4 and day is
+                            ' counting back from curDay. With no holidays ed is curDay-2 and day
+                            ' is 2.5. With two holidays in between, ed is curDay-4 and day is
                             ' 4.5.
-                            day = delayWidth - sd + curWeek - ed + 1
+                            day = delayWidth - sd + curDay - ed + 1
 
                             'Draw delay arrow
                             If delayWidth <> 0 Then
@@ -200,11 +200,11 @@ Partial Friend Class ButtonOfSetWbsEvent
                                     ' The arrow ends at the progress line and spans two columns to
                                     ' its left. It is 1.4 rows high and starts 0.2 rows above row
                                     ' j+1.
-                                    px = CType(.Cells(j + 1, SharedCommonClass.WbsGntSt + ganttCol).Left, Double) + offsetX - 2 * lenWeek * weekStep
+                                    px = CType(.Cells(j + 1, SharedCommonClass.WbsGntSt + ganttCol).Left, Double) + offsetX - 2 * colWidth * weekStep
 
-                                    py = CType(.Cells(j + 1, SharedCommonClass.WbsGntSt + ganttCol).Top, Double) - lenDay * 0.2
-                                    pw = 2 * lenWeek * weekStep
-                                    ph = 1.4 * lenDay
+                                    py = CType(.Cells(j + 1, SharedCommonClass.WbsGntSt + ganttCol).Top, Double) - rowHeight * 0.2
+                                    pw = 2 * colWidth * weekStep
+                                    ph = 1.4 * rowHeight
 
                                     'Draw the leftend arrowhead
                                     oShape = .Shapes.AddShape(MsoAutoShapeType.msoShapeLeftArrow, CType(px, Single), CType(py, Single), CType(pw, Single), CType(ph, Single))
@@ -241,7 +241,7 @@ Partial Friend Class ButtonOfSetWbsEvent
                                 pvStTime = CType(SheetWCells(j, SharedCommonClass.WbsSt), Date)
                                 If pvStTime > SharedCommonClass.CostCnfDate Then
                                     weekOfSt = CType(DateDiff("d", SharedCommonClass.CalFirstDate, pvStTime), Integer)
-                                    Call GetTaskWeek(curWeek, weekOfSt, pvSt, validDay, w)
+                                    Call GetTaskWeek(curDay, weekOfSt, pvSt, validDay, w)
                                     delayWidth = w - isst - 1
                                     If delayWidth < 0 Then delayWidth = 0
 
@@ -282,23 +282,23 @@ Partial Friend Class ButtonOfSetWbsEvent
                             ' becomes 5.
                             If delayWidth - sd > 0 Then sd = sd + 1
                             w = 0
-                            For ed = curWeek + 1 To SharedCommonClass.CalTotalDays
+                            For ed = curDay + 1 To SharedCommonClass.CalTotalDays
                                 If SharedCommonClass.CalHolidayArray(ed) = 0 Then w = w + 1
                                 ' Counts working days forward from the day after the confirmation
-                                ' date. With 4.0 and no holidays, ed is curWeek+4 and day is 4. If
+                                ' date. With 4.0 and no holidays, ed is curDay+4 and day is 4. If
                                 ' the calendar runs out first, day stays 0.
-                                If w >= sd Then day = delayWidth - sd + ed - curWeek : Exit For
+                                If w >= sd Then day = delayWidth - sd + ed - curDay : Exit For
                             Next
 
                             'Draw lead arrow
                             If delayWidth <> 0 Then
                                 pvStr = (CType(delayWidth, Double)).ToString("0.0")
                                 If pvStr <> "0.0" Then
-                                    px = CType(.Cells(j + 1, SharedCommonClass.WbsGntSt + ganttCol).Left, Double) + offsetX - 2 * lenWeek * weekStep
+                                    px = CType(.Cells(j + 1, SharedCommonClass.WbsGntSt + ganttCol).Left, Double) + offsetX - 2 * colWidth * weekStep
 
-                                    py = CType(.Cells(j + 1, SharedCommonClass.WbsGntSt + ganttCol).Top, Double) - lenDay * 0.2
-                                    pw = 2 * lenWeek * weekStep
-                                    ph = 1.4 * lenDay
+                                    py = CType(.Cells(j + 1, SharedCommonClass.WbsGntSt + ganttCol).Top, Double) - rowHeight * 0.2
+                                    pw = 2 * colWidth * weekStep
+                                    ph = 1.4 * rowHeight
 
                                     'Draw the rightend arrowhead
                                     oShape = .Shapes.AddShape(MsoAutoShapeType.msoShapeRightArrow, CType(px, Single), CType(py, Single), CType(pw, Single), CType(ph, Single))
@@ -333,8 +333,8 @@ Partial Friend Class ButtonOfSetWbsEvent
 DrawLine:
                     ' The point is the right edge of the confirmation-date column moved left by
                     ' day columns, at the vertical middle of row j+1.
-                    pxEnd = CType(.Cells(j + 1, SharedCommonClass.WbsGntSt + ganttCol).Left, Double) + offsetX - (day * lenWeek * weekStep)
-                    pyEnd = CType(.Cells(j + 1, SharedCommonClass.WbsGntSt + ganttCol).Top, Double) + lenDay / 2
+                    pxEnd = CType(.Cells(j + 1, SharedCommonClass.WbsGntSt + ganttCol).Left, Double) + offsetX - (day * colWidth * weekStep)
+                    pyEnd = CType(.Cells(j + 1, SharedCommonClass.WbsGntSt + ganttCol).Top, Double) + rowHeight / 2
 
                     'draw progress line
                     Dim ashape As Shape = .Shapes.AddLine(CType(pxStart, Single), CType(pyStart, Single), CType(pxEnd, Single), CType(pyEnd, Single))
@@ -353,7 +353,7 @@ DrawLine:
                 ' The closing segment runs down to the bottom of the last Gantt row at the
                 ' confirmation date, using the first row's height.
                 pxEnd = CType(.Cells(SharedCommonClass.WbsRowEd, SharedCommonClass.WbsGntSt + ganttCol).Left, Double) + offsetX
-                pyEnd = CType(.Cells(SharedCommonClass.WbsRowEd, SharedCommonClass.WbsGntSt + ganttCol).Top, Double) + lenDay
+                pyEnd = CType(.Cells(SharedCommonClass.WbsRowEd, SharedCommonClass.WbsGntSt + ganttCol).Top, Double) + rowHeight
                 Dim ashape1 As Shape = .Shapes.AddLine(CType(pxStart, Single), CType(pyStart, Single), CType(pxEnd, Single), CType(pyEnd, Single))
                 groupArray(maxLines) = "prg_" & (CType(maxLines, String))
                 ashape1.Name = CType(groupArray(maxLines), String)
@@ -368,7 +368,7 @@ DrawLine:
                 Erase groupArray
             End If
         End With
-        owsSheet1.Dispose()
+        WbsSheetW.Dispose()
 
         'シートプロテクト
         Call SharedCommonClass.ProtectSheet(SharedCommonClass.WbsSheet)
