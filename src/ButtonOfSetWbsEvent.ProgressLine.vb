@@ -195,7 +195,7 @@ Partial Friend Class ButtonOfSetWbsEvent
 
                             'Draw delay arrow
                             If delayWidth <> 0 Then
-                                pvStr = (CType(delayWidth, Double)).ToString("0.0")
+                                pvStr = delayWidth.ToString("0.0")
                                 If pvStr <> "0.0" Then
                                     ' The arrow ends at the progress line and spans two columns to
                                     ' its left. It is 1.4 rows high and starts 0.2 rows above row
@@ -292,7 +292,7 @@ Partial Friend Class ButtonOfSetWbsEvent
 
                             'Draw lead arrow
                             If delayWidth <> 0 Then
-                                pvStr = (CType(delayWidth, Double)).ToString("0.0")
+                                pvStr = delayWidth.ToString("0.0")
                                 If pvStr <> "0.0" Then
                                     px = CType(.Cells(j + 1, SharedCommonClass.WbsGntSt + ganttCol).Left, Double) + offsetX - 2 * colWidth * weekStep
 
