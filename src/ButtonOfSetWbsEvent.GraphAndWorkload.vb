@@ -86,10 +86,10 @@ Partial Friend Class ButtonOfSetWbsEvent
             Call CopyRangeTask(wRangeToMod, wSourceRng)
             wRangeToMod.Dispose()
 
-            Dim ddd As Double = CDbl(.Columns(GrfColData).ColumnWidth)
+            wCharWidth = CDbl(.Columns(GrfColData).ColumnWidth)
 
             wSourceRng = .Range(.Columns(GrfColData + 1), .Columns(GrfColData + ReportWeeks))
-            wSourceRng.ColumnWidth = ddd
+            wSourceRng.ColumnWidth = wCharWidth
             wSourceRng.Dispose()
 
             ' Week WTmp is written one column to the right of its source because column GrfColData
@@ -175,7 +175,7 @@ Partial Friend Class ButtonOfSetWbsEvent
         Dim wAddDateS As Date
         Dim wAddDateE As Date
 
-        Dim wColSt As Double              'デフォルトの列幅
+        Dim wColWidth As Double              'デフォルトの列幅
 
         'UsedRange用 
         Dim wLastRow As Integer
@@ -328,10 +328,10 @@ Partial Friend Class ButtonOfSetWbsEvent
 
         ' With a single week there are no extra columns to widen.
         If ReportWeeks > 1 Then
-            wColSt = CDbl(wWl.Columns(WlColSt).ColumnWidth)
+            wColWidth = CDbl(wWl.Columns(WlColSt).ColumnWidth)
             wSourceRng = wWl.Range(wWl.Columns(WlColSt + 1),
                            wWl.Columns(WlColSt + ReportWeeks - 1))
-            wSourceRng.ColumnWidth = wColSt
+            wSourceRng.ColumnWidth = wColWidth
         End If
 
         wRangeToMod = wWl.Range(wWl.Cells(WlRowSt - 4, WlColSt),
@@ -432,31 +432,31 @@ Partial Friend Class ButtonOfSetWbsEvent
 
             wTaskData = wTaskData + 1
 
-            Dim wRange7 As NetOfficeApi.Range
+            Dim wNameCell As NetOfficeApi.Range
 
             ' Formatting goes straight to the sheet, because writing the value array back later
             ' changes only values.
-            wRange7 = wWl.Cells(wRowBase + wTaskData, 2)
-            wRange7.Interior.ColorIndex = 34
+            wNameCell = wWl.Cells(wRowBase + wTaskData, 2)
+            wNameCell.Interior.ColorIndex = 34
 
-            wRange7.Borders(Enums.XlBordersIndex.xlEdgeBottom).LineStyle =
+            wNameCell.Borders(Enums.XlBordersIndex.xlEdgeBottom).LineStyle =
                 Enums.XlLineStyle.xlContinuous
-            wRange7.Borders(Enums.XlBordersIndex.xlEdgeBottom).Weight =
+            wNameCell.Borders(Enums.XlBordersIndex.xlEdgeBottom).Weight =
                 Enums.XlBorderWeight.xlThin
-            wRange7 = Nothing
+            wNameCell = Nothing
 
-            Dim wRange8 As NetOfficeApi.Range
+            Dim wSumRange As NetOfficeApi.Range
 
-            wRange8 = wWl.Range(wWl.Cells(wRowBase + wTaskData, 3),
+            wSumRange = wWl.Range(wWl.Cells(wRowBase + wTaskData, 3),
                             wWl.Cells(wRowBase + wTaskData,
                                 WlColSt + ReportWeeks - 1))
-            wRange8.Interior.ColorIndex = 34
+            wSumRange.Interior.ColorIndex = 34
 
-            wRange8.Borders(Enums.XlBordersIndex.xlEdgeBottom).LineStyle =
+            wSumRange.Borders(Enums.XlBordersIndex.xlEdgeBottom).LineStyle =
                 Enums.XlLineStyle.xlContinuous
-            wRange8.Borders(Enums.XlBordersIndex.xlEdgeBottom).Weight =
+            wSumRange.Borders(Enums.XlBordersIndex.xlEdgeBottom).Weight =
                 Enums.XlBorderWeight.xlThin
-            wRange8 = Nothing
+            wSumRange = Nothing
 
             oWSheetLcells(wTaskData, 2) = wMemTasks(wIntCol).MEMNAME 'ヘッダー行テキスト
 
