@@ -306,8 +306,7 @@ Class SharedInitializationClass
 		finishDate = edRange.Value
 
 		'Get total_days for Project duration 
-		Dim secDiff As Double = CDbl(DateDiff("d", firstDate, finishDate))
-		duration = CInt(secDiff)
+		duration = CInt(DateDiff("d", firstDate, finishDate))
 
 	End Sub
 
@@ -489,7 +488,7 @@ Class SharedInitializationClass
 		Dim objChart As Chart
 		Dim txtRange As TextRange2
 		Dim objAxis As Axis
-		Dim douncts As Single
+		Dim fontSize As Single
 		Dim str1, ValStr, str2 As String
 		Dim ValList As String()
 		Dim xx, mm, yy, rr As Integer
@@ -705,11 +704,11 @@ Class SharedInitializationClass
 			With .Cells(mm, WbsWl)
 				.Value = ValStr & vbLf & "(" & CStr(tgtSht.Range(RngNmCostUnit).Value) & ")"
 				If CultureLang = Lang_ja Then
-					douncts = 11
+					fontSize = 11
 				Else
-					douncts = 9
+					fontSize = 9
 				End If
-				.Font.Size = douncts
+				.Font.Size = fontSize
 			End With
 			.Cells(mm, WbsPrg).Value = My.Resources.TitleSht2_F7
 			.Cells(mm + 1, WbsPrg).Value = My.Resources.TitleSht2_F5_1

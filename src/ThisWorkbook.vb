@@ -185,8 +185,7 @@ Partial Public NotInheritable Class ThisWorkbook
 
             Call ShowOrHideMenuForm()
 
-            Dim targetSheet As String = WbsSheet
-            Dim ws As NetOffice.ExcelApi.Worksheet = DirectCast(MyBook.Sheets(targetSheet), NetOffice.ExcelApi.Worksheet)
+            Dim ws As NetOffice.ExcelApi.Worksheet = DirectCast(MyBook.Sheets(WbsSheet), NetOffice.ExcelApi.Worksheet)
             ws.Activate()
             ws.Dispose()
 
@@ -749,11 +748,11 @@ Partial Public NotInheritable Class ThisWorkbook
 
         StartSpeedup(0)
         Dim sheetBase As NetOffice.ExcelApi.Worksheet = DirectCast(MyBook.Sheets(BaseSheet), NetOffice.ExcelApi.Worksheet)
-        Dim sheetBase1 As NetOffice.ExcelApi.Worksheet = DirectCast(MyBook.Sheets(EvmSheet2), NetOffice.ExcelApi.Worksheet)
+        Dim sheetEvm As NetOffice.ExcelApi.Worksheet = DirectCast(MyBook.Sheets(EvmSheet2), NetOffice.ExcelApi.Worksheet)
         Dim wkReportDay As Integer = 0
         ' A date in EvmSheet2 D2 means EVM data exists. The week start is then not changed, and
         ' the cell is reset from ReportDay, which is 1-based.
-        If IsDate(sheetBase1.Cells(2, 4).Value) Then                                '（goto c) , d) )
+        If IsDate(sheetEvm.Cells(2, 4).Value) Then                                '（goto c) , d) )
             MessageOut(My.Resources.MsgMainClass_1, MessageBoxButtons.OK, "Confirm", MessageBoxIcon.Exclamation)
             UnProtectSheet(BaseSheet)
             sheetBase.Cells(Target.Row, Target.Column).Value = DayNames(ReportDay - 1)
@@ -815,7 +814,7 @@ Partial Public NotInheritable Class ThisWorkbook
         EndSpeedup()
 
         sheetBase.Dispose()
-        sheetBase1.Dispose()
+        sheetEvm.Dispose()
 
     End Sub
 

@@ -32,16 +32,16 @@ Class ButtonOfInitializeEvent
         StartSpeedup(0)
 
         UnProtectSheet(BaseSheet)
-        Dim wsWBS As Worksheet = CType(MyBook.Sheets(BaseSheet), Worksheet)
+        Dim wsBase As Worksheet = CType(MyBook.Sheets(BaseSheet), Worksheet)
 
-        ResTotal = CInt(wsWBS.Range(RngNmResNo).Value)    'リソースの人数
+        ResTotal = CInt(wsBase.Range(RngNmResNo).Value)    'リソースの人数
         ' Example: ResRowSt 5 and ResTotal 3 give rows 5 to 7. With ResTotal 0, rowEd falls below
         ' ResRowSt and the clear is skipped.
         Dim rowEd As Integer = ResRowSt + ResTotal - 1 '配置エリアの最終行
         Dim colDmy As Integer
 
-        If rowEd >= ResRowSt Then wsWBS.Range(wsWBS.Cells(ResRowSt, 3), wsWBS.Cells(rowEd, 7)).ClearContents()
-        wsWBS.Dispose()
+        If rowEd >= ResRowSt Then wsBase.Range(wsBase.Cells(ResRowSt, 3), wsBase.Cells(rowEd, 7)).ClearContents()
+        wsBase.Dispose()
         ProtectSheet(BaseSheet)
 
         UnProtectSheet(WbsSheet)
@@ -309,12 +309,12 @@ Class ButtonOfLevelUpDownEvent
             'タスクエリア以外はコントロールを戻す
         Else
             Dim iCnt As Integer = 0
-            For Each einRow As Range In rngSel
+            For Each selCell As Range In rngSel
                 iCnt += 1
                 ' Each task spans StepNo rows, so only the first cell of every StepNo cells, in
                 ' selection order, is changed. Example: StepNo 2 changes cells 1, 3, 5 and so on.
                 If iCnt Mod StepNo = 1 Then
-                    With einRow
+                    With selCell
                         ' Task cells keep an indent of at least 1.
                         If CInt(.IndentLevel) > 1 Then .IndentLevel = CInt(.IndentLevel) - 1
                     End With
@@ -343,10 +343,10 @@ Class ButtonOfLevelUpDownEvent
             'タスクエリア以外はコントロールを戻す
         Else
             Dim iCnt As Integer = 0
-            For Each einRow As Range In rngSel
+            For Each selCell As Range In rngSel
                 iCnt += 1
                 If iCnt Mod StepNo = 1 Then
-                    With einRow
+                    With selCell
                         ' 15 is Excel's maximum indent level.
                         If CInt(.IndentLevel) < 15 Then .IndentLevel = CInt(.IndentLevel) + 1
                     End With
