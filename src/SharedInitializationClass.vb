@@ -217,20 +217,20 @@ Class SharedInitializationClass
 
 		'<WBS DataSheet>
 		Dim tgtSht As Worksheet = MyBook.Sheets(WbsSheet)
-		Dim memorySt, memoryMax, memoryEd As Integer
+		Dim colDmy, memNo, memEd As Integer
 		With tgtSht
 			'<WBS DataSheet>
 			MaxRows = .Range("A1").EntireColumn.Rows.Count
 			MaxCols = .Range("A1").EntireRow.Columns.Count
 			WbsRowSt = .Range(RngNmWbsSt).Value
 
-			memoryMax = .Range(RngNmMemNo).Value
+			memNo = .Range(RngNmMemNo).Value
 			' Each member takes four columns after WbsMemCol. With WbsMemCol 10 and three members,
 			' WbsPlnAct is 23, WbsSt 24, WbsEd 25, WbsWl 26, WbsPrg 27 and the Gantt starts at 28.
-			' MakeCultureSheets labels members in the same four-column steps. memoryEd is reused
+			' MakeCultureSheets labels members in the same four-column steps. memEd is reused
 			' below for other values.
-			memoryEd = WbsMemCol + 4 * memoryMax + 1
-			WbsPlnAct = memoryEd
+			memEd = WbsMemCol + 4 * memNo + 1
+			WbsPlnAct = memEd
 			WbsSt = WbsPlnAct + 1
 			WbsEd = WbsSt + 1
 			WbsWl = WbsEd + 1
@@ -243,13 +243,13 @@ Class SharedInitializationClass
 			'Gnt Calendar Start&End position
 			If CalTotalDays = -1 Then
 				WbsGntEd = WbsGntSt - 1
-				memoryEd = WbsGntSt
+				memEd = WbsGntSt
 			Else
 				WbsGntEd = WbsGntSt + CalTotalDays
-				memoryEd = WbsGntEd
+				memEd = WbsGntEd
 			End If
 
-			SetUsedRange(tgtSht, 0, memoryEd, WbsRowMax, memorySt)
+			SetUsedRange(tgtSht, 0, memEd, WbsRowMax, colDmy)
 
 			' At least two task blocks are assumed: with WbsRowSt 8 and StepNo 2 the floor is row
 			' 11.
@@ -265,22 +265,22 @@ Class SharedInitializationClass
 			Else
 				' Round WbsRowEd up to a whole block. With WbsRowSt 8, StepNo 3 and WbsRowEd 12,
 				' (12 - 8 + 1) Mod 3 = 2, so WbsRowEd becomes 13, covering two full blocks.
-				memoryEd = (WbsRowEd - WbsRowSt + 1) Mod StepNo
-				If memoryEd <> 0 Then WbsRowEd = WbsRowEd + StepNo - memoryEd
+				memEd = (WbsRowEd - WbsRowSt + 1) Mod StepNo
+				If memEd <> 0 Then WbsRowEd = WbsRowEd + StepNo - memEd
 			End If
 			.Range(RngNmWbsEd).Value = WbsRowEd
 
 			' Day capacity uses WbsMemMax, not this workbook's member count, so it does not change
 			' with the number of members set.
-			memoryEd = WbsMemCol + WbsMemMax * 4 + 5
-			MaxDays = (MaxCols - memoryEd) - 1
+			memEd = WbsMemCol + WbsMemMax * 4 + 5
+			MaxDays = (MaxCols - memEd) - 1
 		End With
 
 		'<Hist DataSheet> Examine upper limit
 		UnProtectSheet(HistSheet)
 		tgtSht = MyBook.Sheets(HistSheet)
 		Dim UsedRowMax As Integer
-		SetUsedRange(tgtSht, 0, 0, UsedRowMax, memorySt)
+		SetUsedRange(tgtSht, 0, 0, UsedRowMax, colDmy)
 		' History rows are counted from the last filled cell in column B; a sheet with only
 		' headers gives zero or less, clamped to 0.
 		NumHist = tgtSht.Cells(UsedRowMax + 1, 2).End(XlDirection.xlUp).Row
