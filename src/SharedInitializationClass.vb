@@ -382,9 +382,8 @@ Class SharedInitializationClass
 					ReportWeek1 = 0
 
 					Dim i As Integer
-					Dim d1, d2 As Integer
+					Dim d2 As Integer
 					For i = 0 To CalTotalDays
-						d1 = WbsGntSt + i
 						TnkCalNum = HoliRng(1, i + 1)
 						TnkCalWeekDay = DayRng(1, i + 1)
 
