@@ -375,7 +375,7 @@ Class SharedInitializationClass
 					Dim DayRng As Object(,) = .Range(.Cells(WbsRowSt - 1, WbsGntSt), .Cells(WbsRowSt - 1, WbsGntEd)).Value
 
 					ReDim CalHolidayArray(CalTotalDays), CalDayNoArray(CalTotalDays)
-					Dim TnkCalWeekDay, TnkCalNum As Integer
+					Dim TnkCalDayNo, TnkCalNum As Integer
 					Dim TnkFirstFlag, TnkCalFstDay As Integer
 					TnkFirstFlag = 0
 					TnkCalFstDay = 0
@@ -385,10 +385,10 @@ Class SharedInitializationClass
 					Dim d2 As Integer
 					For i = 0 To CalTotalDays
 						TnkCalNum = HoliRng(1, i + 1)
-						TnkCalWeekDay = DayRng(1, i + 1)
+						TnkCalDayNo = DayRng(1, i + 1)
 
 						CalHolidayArray(i) = TnkCalNum
-						CalDayNoArray(i) = TnkCalWeekDay
+						CalDayNoArray(i) = TnkCalDayNo
 
 						' Weekday of day i, 1 to 7 with Sunday 1: a Tuesday start (3) with i = 4
 						' gives 0, mapped to 7, Saturday.
