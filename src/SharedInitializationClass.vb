@@ -505,7 +505,6 @@ Class SharedInitializationClass
 		Dim HoliRng As Object(,)
 		Dim rTop, rBase, rDay, holiNo As Integer
 		Dim nextdate As Date
-		Dim nn1, nn2 As Integer
 
 		With tgtSht
 			Call UnProtectSheet(BaseSheet)
@@ -753,9 +752,7 @@ Class SharedInitializationClass
 							If yy = 1 Or CalDayNoArray(yy - 1) = 1 Then
 								nextdate = DateAdd("d", yy - 1, CalFirstDate)
 								If CultureLang = Lang_ja Then
-									nn1 = Year(nextdate)
-									nn2 = Month(nextdate)
-									HoliRng(2, yy) = "'" & CStr(nn1) & "年" & CStr(nn2) & "月"
+									HoliRng(2, yy) = "'" & CStr(Year(nextdate)) & "年" & CStr(Month(nextdate)) & "月"
 								Else
 									HoliRng(2, yy) = "'" & nextdate.ToString("MMM yyyy")
 								End If
