@@ -772,20 +772,20 @@ Partial Public NotInheritable Class ThisWorkbook
                     Dim WorkingDays As Integer = 0
 
                     ReportWeek1 = 0
-                    For i4 As Integer = 0 To CalTotalDays
+                    For iDay As Integer = 0 To CalTotalDays
                         ' CalFirstWeekDay is the weekday of calendar day 0, with Sunday as 1. A
                         ' result of 0 is mapped to 7 for Saturday.
-                        Dim CalWeekDay As Integer = (CalFirstWeekDay + i4) Mod 7         '日曜=1 to 土曜=7
+                        Dim CalWeekDay As Integer = (CalFirstWeekDay + iDay) Mod 7       '日曜=1 to 土曜=7
                         If CalWeekDay = 0 Then CalWeekDay = 7
                         ' The first report day counts only after at least one working day has
                         ' passed. A report day before any working day starts no week.
                         If CalWeekDay = (ReportDay) And (WorkingDays > 0) Then          '基準日の最初の日(Included First*)
-                            ReportWeek1 = i4
+                            ReportWeek1 = iDay
                             Exit For
                         End If
                         ' A CalHolidayArray value of 0 marks a working day. It is counted after
                         ' the test, so the day being tested is not included.
-                        If CalHolidayArray(i4) = 0 Then WorkingDays = WorkingDays + 1
+                        If CalHolidayArray(iDay) = 0 Then WorkingDays = WorkingDays + 1
                     Next
 
                     ' Example: CalTotalDays 29 (30 days) with ReportWeek1 3 gives 27 days left, 3
@@ -912,10 +912,10 @@ Partial Public NotInheritable Class ThisWorkbook
                         If CStr(arrWbs(nWbs, WbsTop)) = "Y" Then
                             Continue For
                         End If
-                        For i2 As Integer = 1 To nMm           '人の数
+                        For iMem As Integer = 1 To nMm         '人の数
                             ' Member names sit every 4 columns, starting one after WbsMemCol:
                             ' member 1 at +1, member 2 at +5.
-                            Dim sName As String = CStr(arrWbs(nWbs, WbsMemCol + 4 * i2 - 3))    '人を選択する
+                            Dim sName As String = CStr(arrWbs(nWbs, WbsMemCol + 4 * iMem - 3))  '人を選択する
                             If sName <> "" Then
                                 If li >= 0 Then
                                     For kk As Integer = 0 To li
