@@ -140,8 +140,7 @@ Partial Public NotInheritable Class ThisWorkbook
 
         ' MyBook is whatever workbook is active at startup, and every later event compares names
         ' against it.
-        Dim app As Excel.Application = Me.Application
-        MyApp = New NetOffice.ExcelApi.Application(Nothing, app)
+        MyApp = New NetOffice.ExcelApi.Application(Nothing, Me.Application)
         MyBook = MyApp.ActiveWorkbook
 
         QuitForced = False
