@@ -610,7 +610,7 @@ Partial Public NotInheritable Class ThisWorkbook
                 Case BaseSheet
                     sheet = DirectCast(MyBook.Sheets(BaseSheet), NetOffice.ExcelApi.Worksheet)
                     ' Only the top-left cell of Target is tested against the resource column.
-                    Dim destination As NetOffice.ExcelApi.Range = MyApp.Cells(Target.Row, Target.Column)     'BaseSheetの変更されたセル
+                    Dim changedCell As NetOffice.ExcelApi.Range = MyApp.Cells(Target.Row, Target.Column)     'BaseSheetの変更されたセル
 
                     With sheet
                         ' Address comparison matches only when exactly that single cell was
@@ -621,7 +621,7 @@ Partial Public NotInheritable Class ThisWorkbook
                             SetBaseWeek(Target)
                         ElseIf Target.Address = .Range(RngNmCostUnit).Address Then                             '単位（千円or万円）
                             SetBaseCost(Target)
-                        ElseIf Not (MyApp.Intersect(destination, .Range(.Cells(ResRowSt, 3), .Cells(ResRowSt + ResMax - 1, 3))) Is Nothing) Then      '資源名
+                        ElseIf Not (MyApp.Intersect(changedCell, .Range(.Cells(ResRowSt, 3), .Cells(ResRowSt + ResMax - 1, 3))) Is Nothing) Then      '資源名
                             ' nn is the number of rows from ResRowSt down to the last non-empty
                             ' name in column 3. When it is 0 or less, nothing is changed.
                             Dim nn As Integer = .Cells(ResRowSt + ResMax, 3).End(NetOffice.ExcelApi.Enums.XlDirection.xlUp).Row - ResRowSt + 1            'テーブルの行数
