@@ -63,8 +63,8 @@ Class ButtonOfInitializeEvent
             .Cells(WbsRowSt + 2 * StepNo - 1, WbsPlnAct - 1)).ClearContents()
             .Range(.Cells(WbsRowSt, WbsPlnAct + 1),
             .Cells(WbsRowSt + 2 * StepNo - 1, WbsPrg)).ClearContents()
-            Dim bkColor As NetOffice.ExcelApi.Interior = CType(.Range(.Cells(WbsRowSt, WbsTop),
-            .Cells(WbsRowSt + 2 * StepNo - 1, WbsPrg)).Interior, NetOffice.ExcelApi.Interior)
+            Dim bkColor As NetOffice.ExcelApi.Interior = .Range(.Cells(WbsRowSt, WbsTop),
+            .Cells(WbsRowSt + 2 * StepNo - 1, WbsPrg)).Interior
             With bkColor
                 .ColorIndex = XlColorIndex.xlColorIndexAutomatic
                 .Pattern = XlPattern.xlPatternAutomatic
