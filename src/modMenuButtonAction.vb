@@ -388,13 +388,13 @@ Class ButtonOfResetActualDataEvent
     Private Sub ResetActualData()
         StartSpeedup(0)
 
-        Dim ws1 As Worksheet = CType(MyBook.Sheets(WbsSheet), Worksheet)
-        Dim ws5 As Worksheet = CType(MyBook.Sheets(EvmSheet2), Worksheet)  '実績基準日取得のため
+        Dim wsWbs As Worksheet = CType(MyBook.Sheets(WbsSheet), Worksheet)
+        Dim wsEvm As Worksheet = CType(MyBook.Sheets(EvmSheet2), Worksheet)  '実績基準日取得のため
 
         ' D2 of EvmSheet2 holds the actual base date. When it is not a date, nothing is cleared
         ' and no prompt is shown.
-        If IsDate(ws5.Cells(2, 4).Value) = True Then
-            Dim dtDateLast As Date = ws5.Cells(2, 4).Value
+        If IsDate(wsEvm.Cells(2, 4).Value) = True Then
+            Dim dtDateLast As Date = wsEvm.Cells(2, 4).Value
             Dim res As DialogResult
             res = MessageOut _
             (My.Resources.MsgEVMHandler_3_1 & dtDateLast & My.Resources.MsgEVMHandler_3_2 & vbCrLf _
@@ -406,12 +406,12 @@ Class ButtonOfResetActualDataEvent
                 UnProtectSheet(WbsSheet)
                 UnProtectSheet(EvmSheet2)
                 'WBS先行工程の削除
-                With ws1
+                With wsWbs
                     ' Rows run only to WbsRowEd as currently stored.
                     .Range(.Cells(WbsRowSt, WbsPreNo), .Cells(WbsRowEd, WbsPreNo)).ClearContents()
                 End With
                 'EVMの日付クリア
-                With ws5
+                With wsEvm
                     .Cells(2, 4).ClearContents()
                 End With
                 ProtectSheet(WbsSheet)
@@ -420,8 +420,8 @@ Class ButtonOfResetActualDataEvent
         End If
 
         ' Released on both paths, whether or not the user confirmed.
-        ws1.Dispose()
-        ws5.Dispose()
+        wsWbs.Dispose()
+        wsEvm.Dispose()
 
         EndSpeedup()
     End Sub
