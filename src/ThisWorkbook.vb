@@ -824,7 +824,6 @@ Partial Public NotInheritable Class ThisWorkbook
         Dim sheetBase As NetOffice.ExcelApi.Worksheet = DirectCast(MyBook.Sheets(BaseSheet), NetOffice.ExcelApi.Worksheet)
         Dim sheetWbs As NetOffice.ExcelApi.Worksheet = DirectCast(MyBook.Sheets(WbsSheet), NetOffice.ExcelApi.Worksheet)
         Dim sheetGraph As NetOffice.ExcelApi.Worksheet = DirectCast(MyBook.Sheets(GraphSheet), NetOffice.ExcelApi.Worksheet)
-        Dim sheetAnl As NetOffice.ExcelApi.Worksheet = DirectCast(MyBook.Sheets(AnlSheet), NetOffice.ExcelApi.Worksheet)
         Dim sheetWl As NetOffice.ExcelApi.Worksheet = DirectCast(MyBook.Sheets(WlSheet), NetOffice.ExcelApi.Worksheet)
         Dim sheetEvm As NetOffice.ExcelApi.Worksheet = DirectCast(MyBook.Sheets(EvmSheet2), NetOffice.ExcelApi.Worksheet)
 
@@ -872,7 +871,6 @@ Partial Public NotInheritable Class ThisWorkbook
         sheetBase.Dispose()
         sheetWbs.Dispose()
         sheetGraph.Dispose()
-        sheetAnl.Dispose()
         sheetWl.Dispose()
         sheetEvm.Dispose()
         EndSpeedup()
