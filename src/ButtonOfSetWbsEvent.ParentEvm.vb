@@ -188,9 +188,10 @@ Partial Class ButtonOfSetWbsEvent
                         ' descendants; counting both would add the same work twice.
                         If CStr(SheetWCells(WbsRowSt + (iArry(ip) - 1) * StepNo, WbsTop)) <> "Y" Then
                             w2 = Sheet1Cells(EvmRowSt + (iArry(ip) - 1) * 3, isevm)
-                            ' In the final week a blank child cell counts as that child's full
-                            ' workload, so the parent ends at the sum of the workloads.
-                            If w2 = 0 And iday = iWLine Then
+                            ' In the final week, and in a week that starts after the child's planned
+                            ' end, a blank child cell counts as that child's full workload, so the
+                            ' parent ends at the sum of the workloads.
+                            If w2 = 0 And (iday = iWLine OrElse (IsDate(SheetWCells(WbsRowSt + (iArry(ip) - 1) * StepNo, WbsEd)) AndAlso CDate(Sheet1Cells(EvmRowSt - 3, isevm)) > CDate(SheetWCells(WbsRowSt + (iArry(ip) - 1) * StepNo, WbsEd)))) Then
                                 w2 = SheetWCells(WbsRowSt + (iArry(ip) - 1) * StepNo, WbsWl)
                             End If
                             ' Each child's cells hold a running total, so only its rise over the

@@ -191,7 +191,8 @@ Public Class SetWbsTests
         Dim s = StartSampleProjectAfterSetWbs()
         Try
             ' EVM1 blocks of 3 rows (PV, AC, EV) from row 8, weeks from F: project, Task A, Task B.
-            Row(s, "EVM1", "F8", 5, 8, 18, 30)
+            ' Task A ends after the status date but in its week: the weeks after count its full 10.
+            Row(s, "EVM1", "F8", 5, 8, 20, 30)
             Row(s, "EVM1", "F9", 5.625, 9, Nothing, Nothing)
             Row(s, "EVM1", "F10", 4.375, 7, Nothing, Nothing)
             Row(s, "EVM1", "B11", 2, "1", "Task A", "PV", 5, 8, Nothing)
@@ -278,10 +279,10 @@ Public Class SetWbsTests
             Assert.Equal(CSng(Left(s, "AD7")), pts("prg_2")(2))          ' Task B not started
             Assert.Equal(CSng(Top(s, "AD13")), pts("prg_3")(3))          ' closes at row 12's bottom
             ' Ahead instead: EV 9 > PV 8. Task A: PV reaches 10 at its end, 2 working days after
-            ' the status date -> +1.0; project: PV 18 after 7 days -> 7 / 10 * 1 = +0.7.
+            ' the status date -> +1.0; project: PV 20 after 7 days -> 7 / 12 * 1 = +0.6.
             Assert.True(s.EditCell("WBS", 10, 19, "0.9"))
             SetWbs(s).AssertDone()
-            Assert.Equal("+0.7", CStr(Internal(shapes("arrow1").TextFrame, "Text")))
+            Assert.Equal("+0.6", CStr(Internal(shapes("arrow1").TextFrame, "Text")))
             Assert.Equal("+1.0", CStr(Internal(shapes("arrow2").TextFrame, "Text")))
             Assert.Equal(33, CInt(Internal(shapes("arrow2"), "AutoShapeType")))    ' right arrow
             Assert.Equal(3, CType(Internal(shapes, "List"), IList).Count)          ' old ones gone
@@ -296,7 +297,7 @@ Public Class SetWbsTests
         Try
             Row(s, "Graph", "C4", 1, 2, 3, 4, 5, Nothing)
             Row(s, "Graph", "C5", #4/1/2024#, #4/7/2024#, #4/10/2024#, #4/21/2024#, #4/26/2024#)
-            Row(s, "Graph", "C6", 0, 5, 8, 18, 30)
+            Row(s, "Graph", "C6", 0, 5, 8, 20, 30)
             Row(s, "Graph", "C7", 0, 5.625, 9, Nothing, Nothing)
             Row(s, "Graph", "C8", 0, 4.375, 7, Nothing, Nothing)
             Dim g = Sheet(s, "Graph")
@@ -434,10 +435,10 @@ Public Class SetWbsTests
                 #4/1/2024#, Nothing, 9, 0.2333)
             Row(s, "WBS", "A11", Nothing, 2, 2, Nothing, 3, "1.1", "Task A")
             Row(s, "WBS", "A13", Nothing, 2, 2, Nothing, 4, "1.2", "Task B")
-            Row(s, "EVM1", "F11", 5, 8, 18, 30)
+            Row(s, "EVM1", "F11", 5, 8, 20, 30)
             Row(s, "EVM1", "F12", 5.625, 9, Nothing)
             Row(s, "EVM1", "F13", 4.375, 7, Nothing)
-            Row(s, "EVM1", "F8", 5, 8, 18, 30)
+            Row(s, "EVM1", "F8", 5, 8, 20, 30)
             Near(30, Cell(s, "WBS", "R7"))
             Row(s, "Analysis", "H9", 30, 8, 9, 7)
         Finally
