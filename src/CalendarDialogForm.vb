@@ -646,6 +646,11 @@ Friend Class CalendarDialogForm
 
         GP_EraseYearMonth()
 
+        ' Hidden before the target is written: a prompt that the write raises (ResEditForm's
+        ' TextChanged) then comes after this form has lost the focus, so the next showing is
+        ' activated again and re-reads its target.
+        HideFormWithoutFlicker(Me)
+
         If g_intEntMode = 1 Then
             ' Mode 1 writes text in the PrpDateFormat format; other modes write the DateTime
             ' itself to the whole range.
@@ -653,8 +658,6 @@ Friend Class CalendarDialogForm
         Else
             g_objRange.Value = g_FormDate1
         End If
-
-        HideFormWithoutFlicker(Me)
 
     End Sub
 

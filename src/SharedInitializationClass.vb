@@ -384,7 +384,8 @@ Class SharedInitializationClass
 					Dim i As Integer
 					Dim d2 As Integer
 					For i = 0 To CalTotalDays
-						TnkCalNum = HoliRng(1, i + 1)
+						' Any non-blank mark is a holiday (1), as Update WBS takes it.
+						TnkCalNum = If(Trim(CStr(HoliRng(1, i + 1))) = "", 0, 1)
 						TnkCalDayNo = DayRng(1, i + 1)
 
 						CalHolidayArray(i) = TnkCalNum

@@ -24,6 +24,9 @@ Public NotInheritable Class UserDialogs
     Private ReadOnly steps As New Queue(Of [Step])
     Private ReadOnly timer As New Timer()
 
+    ' The dialogs already open when it starts are the caller's (the one a button is pressed in).
+    Private ReadOnly callers As List(Of Form) = Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Modal AndAlso f.Visible).ToList()
+
     ' Every dialog answered, in order.
     Public ReadOnly Property Seen As New List(Of DialogRecord)
 
@@ -68,7 +71,7 @@ Public NotInheritable Class UserDialogs
     End Sub
 
     Private Sub OnTick(sender As Object, e As EventArgs)
-        Dim dialog = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal AndAlso f.Visible)
+        Dim dialog = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal AndAlso f.Visible AndAlso Not callers.Contains(f))
         If dialog Is Nothing Then Return
         Dim rec As New DialogRecord With {.Caption = dialog.Text, .Text = MessageText(dialog), .FormType = dialog.GetType().Name}
         Dim [step] = If(steps.Count > 0, steps.Peek(), Nothing)

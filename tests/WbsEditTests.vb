@@ -170,13 +170,13 @@ Public Class WbsEditTests
         Dim s = StartSampleProjectAfterSetWbs()
         Try
             ' The same calendar shown modally for a member's date, before and after the cells' use.
-            Dim memberDate = Sub(k As Keys) OnModal("ResPlanForm", Sub(f) Edit(f, 0, Sub(e) OnModal("CalendarDialogForm", Sub(c)
+            Dim memberDate = Sub(box As String, ks As Keys(), answers As String()) OnModal("ResPlanForm", Sub(f) Edit(f, 0, Sub(e) OnModal("CalendarDialogForm", Sub(c)
                                                                                                                      Assert.True(c.Enabled)
-                                                                                                                     Hit(c, k)
+                                                                                                                     Answering(Sub() Hit(c, ks), answers)
                                                                                                                      Assert.False(c.Visible)
-                                                                                                                 End Sub, Sub() Click(Ctl(Of TextBox)(e, "TxtBoxRStart"), True))),
+                                                                                                                 End Sub, Sub() Click(Ctl(Of TextBox)(e, box), True))),
                                              Sub() Assert.True(s.DoubleClick("WBS", 9, 10)))
-            memberDate(Keys.Enter)
+            memberDate("TxtBoxRStart", {Keys.Enter}, {})
             Dim cal = Calendar(s, 3, 6)
             Assert.True(cal.Visible AndAlso cal.ContainsFocus)
             ' Without the holiday table (en-US) the day shortcuts have no dates and are not offered.
@@ -203,7 +203,16 @@ Public Class WbsEditTests
             Assert.Equal("1 May 2024", PickedDay(cal))
             Click(Ctl(Of Label)(cal, "LBL_06"))
             Assert.Equal(#5/3/2024#, V(s, "Q11"))
-            memberDate(Keys.Escape)
+            memberDate("TxtBoxRStart", {Keys.Escape}, {})
+
+            ' A member's end after the task's, taken back to the task's end on Yes: the cell's
+            ' calendar then shows the cell's date again, and a click writes the clicked day.
+            memberDate("TxtBoxREnd", {Keys.Right, Keys.Enter}, {"later than the task's end", "Yes"})
+            Assert.Equal(#4/12/2024#, V(s, "M9"))
+            Calendar(s, 3, 6, cal)
+            Assert.Equal("12 Apr 2024", PickedDay(cal))
+            Click(Ctl(Of Label)(cal, "LBL_04"))
+            Assert.Equal(#4/3/2024#, V(s, "F3"))
         Finally
             Finish(s)
         End Try
@@ -529,6 +538,8 @@ Public Class WbsEditTests
         Dim s = StartSampleProjectAfterSetWbs()
         Try
             Answering(Sub() Assert.True(s.EditCell("WBS", 3, 23, "x")))
+            ' Saved with the mark and opened again: the start-up takes it as a holiday too.
+            s = Reopened(s)
             SetWbs(s).AssertDone()
             Assert.Equal({1.0, 0.7778}, {V(s, "W3"), Math.Round(CDbl(V(s, "S9")), 4)})
             Assert.True(s.EditCell("WBS", 3, 23, ""))
